@@ -1,0 +1,44 @@
+using System.Diagnostics;
+
+namespace JalteVel.IMP.EvteTo.Module.Classes.Helpers
+{
+    class PerformanceProfiler 
+    {
+        public PerformanceProfiler()
+        {
+            CreatePerformanceCatogorys();
+        }
+
+        public void CreatePerformanceCatogorys()
+        {
+            // The category is created only once; later runs keep the existing definition.
+            if (!PerformanceCounterCategory.Exists("JalteVel"))
+            {
+                CounterCreationDataCollection ccdc = new CounterCreationDataCollection();
+
+                // Add the counter.
+                CounterCreationData averageCount =
+                   new CounterCreationData()
+                   {
+                       CounterName = "average time per operation",
+                       CounterHelp = "Average duration per operation execution",
+                       CounterType = PerformanceCounterType.AverageTimer32
+                   };
+
+                ccdc.Add(averageCount);
+
+                // No category type is given, so the older overload is used, which decides single
+                // or multi instance on its own.
+                PerformanceCounterCategory.Create("JalteVel", "Jaltevel Performance Profiler Counters", ccdc);
+            }
+        }
+
+        public void WritePerformanceCounter(string Catogory, string Counter, string Instance, long Value)
+        {
+            // Opened writable. Each call builds a new counter object and never disposes it.
+            PerformanceCounter _PSC = new PerformanceCounter(Catogory, Counter, Instance, false);
+            _PSC.RawValue = Value;
+        }
+        
+    }
+}

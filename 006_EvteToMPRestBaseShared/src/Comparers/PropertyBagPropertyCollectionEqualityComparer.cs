@@ -1,0 +1,54 @@
+using System.Collections.Generic;
+using System.Linq;
+
+namespace EvteTo.MP.RestBase.Shared.Comparers
+{
+    public class PropertyBagPropertyCollectionEqualityComparer : IEqualityComparer<Dictionary<string, Dictionary<string, object>>>
+    {
+        public bool Equals(Dictionary<string, Dictionary<string, object>> x, Dictionary<string, Dictionary<string, object>> y)
+        {
+            // If y is null
+            if (y == null)
+            {
+                return x == null;
+            }
+            // If x is null y is not (the first condition we've already checked)
+            if (x == null)
+            {
+                return false;
+            }
+            // Check for ReferenceEquality. 
+            if (ReferenceEquals(x, y))
+                return true;
+
+            var propertyCollections = x.Values.First();
+            var y_propertyCollections = y.Values.First();
+            // Check for count
+            if (propertyCollections.Count != y_propertyCollections.Count)
+                return false;
+
+            // Item collections are equivalent, check values
+            foreach (var property in propertyCollections)
+            {
+                if (!y_propertyCollections.ContainsKey(property.Key))
+                {
+                    return false;
+                }
+                object propertyValue = y_propertyCollections[property.Key];
+
+                if (propertyValue == null && property.Value != null || propertyValue != null && property.Value == null)
+                    return false;
+
+                if (propertyValue != null && property.Value != null && !property.Value.Equals(propertyValue))
+                    return false;
+            }
+
+            return true;
+        }
+
+        public int GetHashCode(Dictionary<string, Dictionary<string, object>> obj)
+        {
+            return obj.GetHashCode();
+        }
+    }
+}
