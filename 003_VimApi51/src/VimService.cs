@@ -4,6 +4,7 @@ namespace VimApi_51 {
     using System.Xml.Serialization;
     using VimApi;    
     
+    [System.Web.Services.WebServiceBindingAttribute(Name="VimBinding", Namespace="urn:vim25")]
     public partial class VimService : System.Web.Services.Protocols.SoapHttpClientProtocol {
 
         /// <summary>
@@ -178,5 +179,37 @@ namespace VimApi_51 {
         /// is removed before then will not receive it.
         /// </summary>
         public event QueryConfigOptionDescriptorCompletedEventHandler QueryConfigOptionDescriptorCompleted;
+
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("urn:vim25/5.1", RequestNamespace="urn:vim25", ResponseNamespace="urn:vim25", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [return: System.Xml.Serialization.XmlElementAttribute("returnval")]
+        public ServiceContent RetrieveServiceContent(ManagedObjectReference _this) {
+            object[] results = this.Invoke("RetrieveServiceContent", new object[] {
+                        _this});
+            return ((ServiceContent)(results[0]));
+        }
+
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("urn:vim25/5.1", RequestNamespace="urn:vim25", ResponseNamespace="urn:vim25", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [return: System.Xml.Serialization.XmlElementAttribute("returnval")]
+        public UserSession Login(ManagedObjectReference _this, string userName, string password, string locale) {
+            object[] results = this.Invoke("Login", new object[] {
+                        _this,
+                        userName,
+                        password,
+                        locale});
+            return ((UserSession)(results[0]));
+        }
+
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("urn:vim25/5.1", RequestNamespace="urn:vim25", ResponseNamespace="urn:vim25", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        public void Logout(ManagedObjectReference _this) {
+            this.Invoke("Logout", new object[] {
+                        _this});
+        }
+
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("urn:vim25/5.1", RequestNamespace="urn:vim25", ResponseNamespace="urn:vim25", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        public void TerminateSession(ManagedObjectReference _this, [System.Xml.Serialization.XmlElementAttribute("sessionId")] string[] sessionId) {
+            this.Invoke("TerminateSession", new object[] {
+                        _this,
+                        sessionId});
+        }
     }
 }
