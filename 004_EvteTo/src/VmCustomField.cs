@@ -1,5 +1,7 @@
 using System;
 
+namespace EvteTo.MP.Commons
+{
 public class VmCustomField
 {
     public string nameField = String.Empty;
@@ -8,4 +10,5 @@ public class VmCustomField
     /// Int32.MinValue marks the key as not set; check before use.
     /// </summary>
     public int keyDef = Int32.MinValue;
+}
 }

@@ -338,7 +338,7 @@ namespace EvteTo.MP.RestBase.Client
         /// Gets the guest information of the powered on virtual machines.
         /// </summary>
         /// <returns>Dictionary (string, Dictionary (string, Dictionary (string, object))).</returns>
-        public async Task<Dictionary<string, Dictionary<string, Dictionary<string, object>>>> GetGuestInformationAsync(string virtualMachineId, string objectType, string diskPath)
+        public async Task<Dictionary<string, Dictionary<string, Dictionary<string, object>>>> GetGuestInformationAsync(string objectType, string virtualMachineId = null, string diskPath = null)
         {
             var result = new Dictionary<string, Dictionary<string, Dictionary<string, object>>>();
             var fileName = $"{ _logger.EventLogSource }.json";
