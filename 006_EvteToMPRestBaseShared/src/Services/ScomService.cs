@@ -316,6 +316,29 @@ namespace EvteTo.MP.RestBase.Shared.Services
         }
 
         /// <summary>
+        /// Acknowledge connector monitoring alerts: mark them as received for that connector
+        /// </summary>
+        /// <param name="alerts"></param>
+        /// <param name="connectorId"></param>
+        /// <returns></returns>
+        public Task AcknowledgeConnectorMonitoringAlertsAsync(ICollection<ConnectorMonitoringAlert> alerts, string connectorId)
+        {
+            if (alerts == null)
+                throw new ArgumentNullException(nameof(alerts));
+            if (string.IsNullOrEmpty(connectorId))
+                throw new ArgumentNullException(nameof(connectorId));
+
+            if (_managementGroup == null)
+                _managementGroup = new ManagementGroup(_managementServerName);
+            if (!_managementGroup.IsConnected)
+                _managementGroup.Reconnect();
+
+            MonitoringConnector connector = _managementGroup.ConnectorFramework.GetConnector(Guid.Parse(connectorId));
+            connector.AcknowledgeMonitoringAlerts(alerts);
+            return Task.FromResult(0);
+        }
+
+        /// <summary>
         /// Update Monitoring Alert
         /// </summary>
         /// <param name="alert"></param>
