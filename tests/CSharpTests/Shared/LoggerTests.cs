@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using EvteTo.MP.RestBase.Shared.Services;
 using Xunit;
 
@@ -30,7 +31,9 @@ namespace EvteTo.Tests.Shared
             logger.TraceEvent(TraceEventType.Information, 9, new string('x', 40000));
             logger.SetTraceLevel(7);
 
-            string[] lines = console.ToString().Split(new[] { Environment.NewLine }, StringSplitOptions.RemoveEmptyEntries);
+            // Other tests running meanwhile may write to the console too: keep this source's lines.
+            string[] lines = console.ToString().Split(new[] { Environment.NewLine }, StringSplitOptions.RemoveEmptyEntries)
+                .Where(l => l.StartsWith("EvteTo.Tests ")).ToArray();
             Assert.Equal(2, lines.Length);
             Assert.Equal("EvteTo.Tests Error: 7 : [Pid:" + Process.GetCurrentProcess().Id + "][Instance:" + Guid.Empty + "][Correlation:" + Guid.Empty + "]disk C: full", lines[0]);
             Assert.Equal(30000, lines[1].Length - lines[1].IndexOf('['));
