@@ -110,8 +110,9 @@ Public Class AdvancedLogger
     End Sub
     Public Sub DeleteLogFile()
     End Sub
-    Public Sub LogException(ex As Exception, Optional MethodStr As String = "notset")
-    End Sub
+    Public Function LogException(ex As Exception, Optional MethodStr As String = "notset") As Exception
+        Return ex
+    End Function
 
     ''' <summary>
     ''' LogException(ex) alone always binds to the overload above, because this one needs its
@@ -235,6 +236,33 @@ Public Class AdvancedLogger
 
     Public Shared Sub LogSharedEx(ex As Exception, Optional functionName As String = "", Optional logger As AdvancedLogger = Nothing)
     End Sub
+    Public sg_IO As New IOHelpers
+    Public sg_HTML As New HtmlFuncs
+    Public Sub Info(str As String)
+    End Sub
+    Public Sub Warning(str As String)
+    End Sub
+    Public Sub Warning(ex As Exception)
+    End Sub
+    Public Sub Warn(str As String)
+    End Sub
+    Public Sub [Error](str As String)
+    End Sub
+    Public Sub [Error](ex As Exception)
+    End Sub
+    Public Sub LLHeader(msg As String, level As Integer)
+    End Sub
+    Public Function logCore(verbosity As LogVerbosity, methodStr As String, silent As Boolean) As LogContext
+        Return Nothing
+    End Function
+    Public Function logCore(verbosity As LogVerbosity, methodStr As String, Optional objectStr As String = "", Optional stateStr As String = "",
+                            Optional threadName As String = Nothing, Optional ignoreLoggingOptions As Boolean = False, Optional arguments As String() = Nothing) As LogContext
+        Return Nothing
+    End Function
+    Public Function logCore(Of T)(verbosity As LogVerbosity, methodStr As String, Optional objectStr As String = "", Optional stateStr As String = "",
+                            Optional threadName As String = Nothing, Optional ignoreLoggingOptions As Boolean = False, Optional arguments As String() = Nothing) As LogContext(Of T)
+        Return Nothing
+    End Function
     Private Function IsLoggerEnabled() As Boolean
         Return True
     End Function

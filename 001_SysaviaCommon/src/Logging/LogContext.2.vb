@@ -22,6 +22,19 @@ Namespace Logging
         Private _resultDescriber As Func(Of T, String)
         Private _resultDumper As Func(Of T, String)
 
+        Public Sub New(logger As AdvancedLogger, options As LogContextOptions,
+                       methodStr As String, objectStr As String, stateStr As String, threadName As String, ParamArray arguments As String())
+            MyBase.New(logger, options, methodStr, objectStr, stateStr, threadName, arguments)
+        End Sub
+
+        ''' <summary>
+        ''' Called by Dispose once a LogResult overload has set mayBeUpdated.
+        ''' </summary>
+        Protected Overrides Sub UpdateResult()
+            updateResultData()
+            updateResultText()
+        End Sub
+
 
         ''' <summary>
         ''' Holds the default of T until a LogResult overload has run.
@@ -90,10 +103,10 @@ Namespace Logging
         ''' _resultData and _resultText keep their previous values.
         ''' </summary>
         Private Sub updateResultData()
-            If Not _resultDumper Is Nothing AndAlso Not _result Is Nothing Then _resultData = _resultDumper(_result)
+            If Not _resultDumper Is Nothing AndAlso Not _result Is Nothing Then resultData = _resultDumper(_result)
         End Sub
         Private Sub updateResultText()
-            If Not _resultDescriber Is Nothing AndAlso Not _result Is Nothing Then _resultText = _resultDescriber(_result)
+            If Not _resultDescriber Is Nothing AndAlso Not _result Is Nothing Then resultText = _resultDescriber(_result)
         End Sub
 
         Public Sub LogResult(ByVal results As IEnumerable(Of SQLResultRow), p2 As Object, p3 As String)
@@ -205,7 +218,7 @@ Namespace Logging
 
         <Extension()>
         Public Function LogMethod(Of T)(logger As AdvancedLogger, ByVal methodStr As String) As LogContext(Of T)
-            Return logger.logCore(LogVerbosity.method, methodStr)
+            Return logger.logCore(Of T)(LogVerbosity.method, methodStr)
         End Function
 
         ''' <summary>
@@ -218,12 +231,12 @@ Namespace Logging
             ' guarded there.
             Return Nothing
 #End If
-            Return logger.logCore(LogVerbosity.method, methodStr)
+            Return logger.logCore(Of T)(LogVerbosity.method, methodStr)
         End Function
 
         <Extension()>
         Public Function LogMethod(Of T)(logger As AdvancedLogger, ByVal methodStr As String, ParamArray arguments As String()) As LogContext(Of T)
-            Return logger.logCore(LogVerbosity.method, methodStr, arguments:=arguments)
+            Return logger.logCore(Of T)(LogVerbosity.method, methodStr, arguments:=arguments)
         End Function
 
         ''' <summary>
@@ -231,12 +244,12 @@ Namespace Logging
         ''' </summary>
         <Extension()>
         Public Function LogMethodCompact(Of T)(logger As AdvancedLogger, ByVal methodStr As String) As LogContext(Of T)
-            Return logger.logCore(LogVerbosity.methodCompact, methodStr)
+            Return logger.logCore(Of T)(LogVerbosity.methodCompact, methodStr)
         End Function
 
         <Extension()>
         Public Function LogMethodCompact(Of T)(logger As AdvancedLogger, ByVal methodStr As String, ParamArray arguments As String()) As LogContext(Of T)
-            Return logger.logCore(LogVerbosity.methodCompact, methodStr, arguments:=arguments)
+            Return logger.logCore(Of T)(LogVerbosity.methodCompact, methodStr, arguments:=arguments)
         End Function
 
         <Extension()>
@@ -244,12 +257,12 @@ Namespace Logging
 #If Not Debug Then
             Return Nothing
 #End If
-            Return logger.logCore(LogVerbosity.methodCompact, methodStr, arguments:=arguments)
+            Return logger.logCore(Of T)(LogVerbosity.methodCompact, methodStr, arguments:=arguments)
         End Function
 
         <Extension()>
         Public Function LogMethodFull(Of T)(logger As AdvancedLogger, ByVal methodStr As String, ByVal objectStr As String, ByVal stateStr As String, ParamArray arguments As String()) As LogContext(Of T)
-            Return logger.logCore(LogVerbosity.method, methodStr, objectStr, stateStr, arguments:=arguments)
+            Return logger.logCore(Of T)(LogVerbosity.method, methodStr, objectStr, stateStr, arguments:=arguments)
         End Function
 
         <Extension()>
@@ -257,12 +270,12 @@ Namespace Logging
 #If Not Debug Then
             Return Nothing
 #End If
-            Return logger.logCore(LogVerbosity.method, methodStr, objectStr, stateStr, arguments:=arguments)
+            Return logger.logCore(Of T)(LogVerbosity.method, methodStr, objectStr, stateStr, arguments:=arguments)
         End Function
 
         <Extension()>
         Public Function LogMethodFullCompact(Of T)(logger As AdvancedLogger, ByVal methodStr As String, ByVal objectStr As String, ByVal stateStr As String, ParamArray arguments As String()) As LogContext(Of T)
-            Return logger.logCore(LogVerbosity.methodCompact, methodStr, objectStr, stateStr, arguments:=arguments)
+            Return logger.logCore(Of T)(LogVerbosity.methodCompact, methodStr, objectStr, stateStr, arguments:=arguments)
         End Function
 
         ''' <summary>
@@ -273,7 +286,7 @@ Namespace Logging
             ' resultValue is evaluated before this call, so LogResult opens and closes the context
             ' at once. The timing covers only the logging, not the work that produced the value.
             ' Example: Return LoadUsers().LoggedBy(logger, "LoadUsers").
-            Return logger.logCore(LogVerbosity.method, methodStr, ignoreLoggingOptions:=True).LogResult(resultValue)
+            Return logger.logCore(Of T)(LogVerbosity.method, methodStr, ignoreLoggingOptions:=True).LogResult(resultValue)
         End Function
 
         ''' <summary>
@@ -281,7 +294,7 @@ Namespace Logging
         ''' </summary>
         <Extension()>
         Public Function LoggedBy(Of T)(resultValue As T, logger As AdvancedLogger, ByVal methodStr As String, ParamArray arguments As String()) As T
-            Return logger.logCore(LogVerbosity.method, methodStr, arguments:=arguments, ignoreLoggingOptions:=True).LogResult(resultValue)
+            Return logger.logCore(Of T)(LogVerbosity.method, methodStr, arguments:=arguments, ignoreLoggingOptions:=True).LogResult(resultValue)
         End Function
 #End Region
 

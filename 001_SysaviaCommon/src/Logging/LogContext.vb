@@ -18,6 +18,12 @@ Public Class LogContext
     Private hasCanceled As Boolean
     Protected logger As AdvancedLogger
     Private disposedValue As Boolean
+    ''' <summary>
+    ''' Set by LogContext(Of T).LogResult: Dispose then asks UpdateResult for resultText and resultData.
+    ''' </summary>
+    Protected mayBeUpdated As Boolean
+    Protected Overridable Sub UpdateResult()
+    End Sub
 
     ''' <summary>
     ''' threadName and every string after it are positional; the remaining strings go into

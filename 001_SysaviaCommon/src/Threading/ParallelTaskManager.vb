@@ -143,7 +143,7 @@ Public Class ParallelTaskManager
         Return Nothing
     End Function
 
-    Default Public ReadOnly Property Tasks(ByVal id As Integer) As ParallelTaskInfo
+    Default Public ReadOnly Property Item(ByVal id As Integer) As ParallelTaskInfo
         Get
             Return Me._parallelTaskMap.Item(id)
         End Get

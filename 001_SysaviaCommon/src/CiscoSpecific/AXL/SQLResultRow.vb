@@ -23,7 +23,7 @@ Public Class SQLResultRow
         End Get
     End Property
 
-    Default Public ReadOnly Property Fields(ByVal fieldName As String) As String
+    Default Public ReadOnly Property Item(ByVal fieldName As String) As String
         Get
             Return reader.GetField(fieldName, rowIndex)
         End Get
