@@ -76,8 +76,8 @@ Namespace Gurock.SmartInspect
         Public Sub LogAssert(condition As Boolean, title As String)
             If Not condition Then SendLogEntry(LogEntryType.Assert, ViewerId.Title, title)
         End Sub
-        Public Sub LogException(ex As Exception)
-            SendLogEntry(LogEntryType.Error, ViewerId.Data, ex.GetType.Name & ": " & ex.Message, ex.ToString)
+        Public Sub LogException(ex As Exception, Optional title As String = Nothing)
+            SendLogEntry(LogEntryType.Error, ViewerId.Data, If(title, ex.GetType.Name & ": " & ex.Message), ex.ToString)
         End Sub
         Public Sub LogText(title As String, text As String)
             SendLogEntry(LogEntryType.Text, ViewerId.Data, title, text)

@@ -16,7 +16,7 @@ Public Module ILoggerHostExtension
     ''' Je kunt in Generic Type Constraints niet meegeven dat het type moet voldoen aan zowel een interface als een type parameter.</remarks>
     <Extension()> _
     Private Function GetActiveLogger(ByVal host As ILoggerHost) As AdvancedLogger
-        Return Nothing
+        Return If(host.LoggerSuppressed, Nothing, host.SILogger)
     End Function
 
     ''' <summary>
@@ -24,20 +24,20 @@ Public Module ILoggerHostExtension
     ''' </summary>
     <Extension()> _
     Public Function LogMethod(ByVal host As ILoggerHost, methodStr As String) As LogContext
-        Return Nothing
+        Return If(host.GetActiveLogger Is Nothing, Nothing, host.GetActiveLogger.LogMethod(FormatMethodCall(host, methodStr)))
     End Function
     <Extension()> _
    Public Function LogMethodDebugOnly(ByVal host As ILoggerHost, methodStr As String) As LogContext
-        Return Nothing
+        Return If(host.GetActiveLogger Is Nothing, Nothing, host.GetActiveLogger.LogMethodDebugOnly(FormatMethodCall(host, methodStr)))
     End Function
 
     <Extension()> _
    Public Function LogMethodAsync(ByVal host As ILoggerHost, methodStr As String) As LogContext
-        Return Nothing
+        Return If(host.GetActiveLogger Is Nothing, Nothing, host.GetActiveLogger.LogMethodAsync(FormatMethodCall(host, methodStr, True)))
     End Function
     <Extension()> _
     Public Function LogMethod(ByVal host As ILoggerHost, methodStr As String, ParamArray arguments As String()) As LogContext
-        Return Nothing
+        Return If(host.GetActiveLogger Is Nothing, Nothing, host.GetActiveLogger.LogMethod(FormatMethodCall(host, methodStr), arguments))
     End Function
 
 
@@ -47,12 +47,12 @@ Public Module ILoggerHostExtension
     ''' </summary>
     <Extension()> _
     Public Function LogMethodAsync(ByVal host As ILoggerHost, methodStr As String, threadName As String, ParamArray arguments As String()) As LogContext
-        Return Nothing
+        Return If(host.GetActiveLogger Is Nothing, Nothing, host.GetActiveLogger.LogMethodAsync(FormatMethodCall(host, methodStr, True), threadName, arguments))
     End Function
 
     <Extension()> _
 Public Function LogMethodAsyncDebugOnly(ByVal host As ILoggerHost, methodStr As String, threadName As String, ParamArray arguments As String()) As LogContext
-        Return Nothing
+        Return If(host.GetActiveLogger Is Nothing, Nothing, host.GetActiveLogger.LogMethodAsyncDebugOnly(FormatMethodCall(host, methodStr, True), threadName, arguments))
     End Function
 
     ''' <summary>
@@ -61,11 +61,11 @@ Public Function LogMethodAsyncDebugOnly(ByVal host As ILoggerHost, methodStr As 
     ''' </summary>
     <Extension()> _
     Public Function LogMethodFull(ByVal host As ILoggerHost, methodStr As String, objectStr As String, stateStr As String, ParamArray arguments As String()) As LogContext
-        Return Nothing
+        Return If(host.GetActiveLogger Is Nothing, Nothing, host.GetActiveLogger.LogMethodFull(FormatMethodCall(host, methodStr), objectStr, stateStr, arguments))
     End Function
     <Extension()> _
     Public Function LogMethodFullAsync(ByVal host As ILoggerHost, methodStr As String, objectStr As String, stateStr As String, ParamArray arguments As String()) As LogContext
-        Return Nothing
+        Return If(host.GetActiveLogger Is Nothing, Nothing, host.GetActiveLogger.LogMethodFull(FormatMethodCall(host, methodStr, True), objectStr, stateStr, arguments))
     End Function
 
     ''' <summary>
@@ -74,34 +74,35 @@ Public Function LogMethodAsyncDebugOnly(ByVal host As ILoggerHost, methodStr As 
     ''' </summary>
     <Extension()> _
     Public Function LogMethod(Of T)(ByVal host As ILoggerHost, methodStr As String) As LogContext(Of T)
-        Return Nothing
+        Return If(host.GetActiveLogger Is Nothing, Nothing, host.GetActiveLogger.LogMethod(Of T)(FormatMethodCall(host, methodStr)))
     End Function
 
     <Extension()> _
     Public Function LogMethodCompact(Of T)(ByVal host As ILoggerHost, methodStr As String) As LogContext(Of T)
-        Return Nothing
+        Return If(host.GetActiveLogger Is Nothing, Nothing, host.GetActiveLogger.LogMethodCompact(Of T)(FormatMethodCall(host, methodStr)))
     End Function
 
     <Extension()> _
     Public Function LogMethod(Of T)(ByVal host As ILoggerHost, methodStr As String, ParamArray arguments As String()) As LogContext(Of T)
-        Return Nothing
+        Return If(host.GetActiveLogger Is Nothing, Nothing, host.GetActiveLogger.LogMethod(Of T)(FormatMethodCall(host, methodStr), arguments))
     End Function
 
     <Extension()> _
    Public Function LogMethodCompact(Of T)(ByVal host As ILoggerHost, methodStr As String, ParamArray arguments As String()) As LogContext(Of T)
-        Return Nothing
+        Return If(host.GetActiveLogger Is Nothing, Nothing, host.GetActiveLogger.LogMethodCompact(Of T)(FormatMethodCall(host, methodStr), arguments))
     End Function
 
     <Extension()> _
     Public Function LogMethodFull(Of T)(ByVal host As ILoggerHost, methodStr As String, objectStr As String, stateStr As String, ParamArray arguments As String()) As LogContext(Of T)
-        Return Nothing
+        Return If(host.GetActiveLogger Is Nothing, Nothing, host.GetActiveLogger.LogMethodFull(Of T)(FormatMethodCall(host, methodStr), objectStr, stateStr, arguments))
     End Function
     ''' <summary>
     ''' Not an extension and private, so it is callable only inside this module as
     ''' FormatMethodCall(host, ...).
     ''' </summary>
     Private Function FormatMethodCall(ByVal host As ILoggerHost, methodStr As String, Optional isAsync As Boolean = False) As String
-        Return Nothing
+        ' Example: a LicenseManager host and "Load" give "LicenseManager.Load", or "LicenseManager.Load (async)".
+        Return host.GetType.ToLogFriendlyName & "." & methodStr & If(isAsync, " (async)", "")
     End Function
 
     ''' <summary>
@@ -114,7 +115,7 @@ Public Function LogMethodAsyncDebugOnly(ByVal host As ILoggerHost, methodStr As 
     ''' <returns></returns>
     <Extension()> _
     Public Function LoggedBy(Of T)(resultValue As T, host As ILoggerHost, methodStr As String) As T
-        Return Nothing
+        Return If(host.GetActiveLogger Is Nothing, resultValue, resultValue.LoggedBy(host.GetActiveLogger, FormatMethodCall(host, methodStr)))
     End Function
 
     ''' <summary>
@@ -128,7 +129,7 @@ Public Function LogMethodAsyncDebugOnly(ByVal host As ILoggerHost, methodStr As 
     ''' <remarks></remarks>
     <Extension()> _
     Public Function LoggedBy(Of T)(resultValue As T, host As ILoggerHost, methodStr As String, ParamArray arguments As String()) As T
-        Return Nothing
+        Return If(host.GetActiveLogger Is Nothing, resultValue, resultValue.LoggedBy(host.GetActiveLogger, FormatMethodCall(host, methodStr), arguments))
     End Function
 
 End Module

@@ -110,6 +110,10 @@ Namespace Logging
         End Sub
 
         Public Sub LogResult(ByVal results As IEnumerable(Of SQLResultRow), p2 As Object, p3 As String)
+            ' p2 may bring a row dumper; by default a row shows as "field=value, ...". p3 names a row.
+            Dim rowDumper = If(TryCast(p2, Func(Of SQLResultRow, String)),
+                               Function(row As SQLResultRow) String.Join(", ", row.KeyValues.Select(Function(kv) kv.Key & "=" & kv.Value)))
+            LogResult(results, rowDumper, If(p3, "row"))
         End Sub
     End Class
 

@@ -78,7 +78,7 @@ Namespace Logging
                 Dim Total_errortype As Integer 'unused
 
                 GetHTMLErrorsList = modStr.HTML_single_column_table(
-                    Nothing, path, logger, Total_errorcount, Total_errortype, Nothing, Nothing)
+                    errors_title_Coll, path, logger, Total_errorcount, Total_errortype, errors_link_Coll, HTML_Packets)
 
             Catch e As Exception
                 ' err uses <BR /> separators so it can be shown inside HTML.
@@ -518,19 +518,21 @@ Namespace Logging
             Return New ASCIIEncoding().GetString(buffer, 0, buffer.Length)
         End Function
 
+        ''' <summary>A colour is an Int32 ARGB value.</summary>
         Public Shared Function ReadColor(ByVal reader As BinaryReader) As Color
-            ThrowException()
-            Return Nothing
+            Return Color.FromArgb(reader.ReadInt32())
         End Function
 
+        ''' <summary>A timestamp is an Int64 as made by DateTime.ToBinary.</summary>
         Public Shared Function ReadTimestamp(ByVal reader As BinaryReader) As DateTime
-            ThrowException()
-
-            Return Nothing
+            Return DateTime.FromBinary(reader.ReadInt64())
         End Function
 
+        ''' <summary>Copies size bytes of packet data to [to]; a negative size is not a packet.</summary>
         Public Shared Sub ReadData(ByVal from As BinaryReader, ByVal [to] As Stream, ByVal size As Integer)
-            ThrowException()
+            If size < 0 Then ThrowException()
+            Dim data = from.ReadBytes(size)
+            [to].Write(data, 0, data.Length)
         End Sub
 
     End Class
