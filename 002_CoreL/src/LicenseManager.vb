@@ -53,6 +53,7 @@ Public Class LicenseManager
         Me.product = product
         Me.getStatusXML = getStatusXML
         Me.setStatusXML = setStatusXML
+        Me.licClient = New LicensingClient()
     End Sub
 
 #End Region
@@ -69,6 +70,7 @@ Public Class LicenseManager
 
         'xml to object
         Me.licStatus = LicenseStatus.FromXml(xml)
+        Me.licClient.SetStatusContext(Me.licStatus)
 
     End Sub
 
@@ -264,7 +266,8 @@ Public Class LicenseManager
 #Region " GetLicenseFilePath "
 
     Private Function getLicenseFilePath(ByVal isPerUserPath As Boolean) As String
-        Return Nothing
+        Dim folder As Environment.SpecialFolder = If(isPerUserPath, Environment.SpecialFolder.ApplicationData, Environment.SpecialFolder.CommonApplicationData)
+        Return Path.Combine(Environment.GetFolderPath(folder), "Sysavia", Me.product, Me.product & ".lic")
     End Function
 
 #End Region
@@ -272,7 +275,13 @@ Public Class LicenseManager
 #Region " Load License "
 
     Private Function loadLicenseFromFile(Optional ByVal forceReload As Boolean = False) As LicenseSettings
-        Return Nothing
+        If Not forceReload AndAlso Me.licSettings IsNot Nothing Then Return Me.licSettings
+
+        'the machine's license file, else the user's
+        Dim fn As String = getLicenseFilePath(False)
+        If Not File.Exists(fn) Then fn = getLicenseFilePath(True)
+        Dim err As String = ""
+        Return LicensingServices.LoadLicense(Me.product, fn, True, Me.logger, err)
     End Function
 
 #End Region
@@ -280,7 +289,7 @@ Public Class LicenseManager
 #Region " Get License "
 
     Private Function getLicense() As LicenseSettings
-        Return Nothing
+        Return loadLicenseFromFile(True)
     End Function
 
 #End Region
@@ -288,6 +297,10 @@ Public Class LicenseManager
 #End Region
 
     Public Sub Get_License_Details(ByRef IP As String, ByRef Version As String, ByRef err As String)
+        Dim settings As LicenseSettings = getLicense()
+        IP = settings.Terms.IP
+        Version = settings.Terms.Version
+        err = settings.UserFriendlyErrString
     End Sub
 
 

@@ -63,7 +63,7 @@ Public Class LicensingClient
     ''' </summary>
     Public Function Test(logger As AdvancedLogger) As Boolean
         Dim msg As String
-        Dim result As LicensingResponse = Me.LMS_Query(New LicensingRequest With {.RequestType = LicensingRequestType.Test}, logger)
+        Dim result As LicensingResponse = Me.LMS_Query(New LicensingRequest With {.RequestType = LicensingRequestType.TestNetwork}, logger)
 
         If result Is Nothing Then
             msg = "Test request returns 'failed' [not reachable]."
@@ -108,7 +108,7 @@ Public Class LicensingClient
 
     Public Function RequestNewLicense(product As String, contractID As String, firstName As String, lastName As String, email As String, comment As String, hid As String, logger As AdvancedLogger) As LicensingResponse
         Dim request As New LicensingRequest
-        request.RequestType = LicensingRequestType.RequestNewLicense
+        request.RequestType = LicensingRequestType.RequestLicense
         request.Product = product
         request.ContractID = contractID
         request.HardwareID = hid

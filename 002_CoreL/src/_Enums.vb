@@ -147,6 +147,11 @@ Public Enum LicensingRequestType
     ''' </summary>
     GetLicenseStatus
 
+    ''' <summary>
+    ''' Request a license with the approver's credentials instead of a ticket (LMS).
+    ''' </summary>
+    RequestNewLicenseNoTicket
+
 End Enum
 
 
@@ -165,4 +170,17 @@ Public Enum RegOp
     ''' </summary>
     Write
 
+End Enum
+
+
+''' <summary>
+''' Why a license check failed. The zero value means no failure.
+''' </summary>
+Public Enum LicenseFailReason
+    None
+    NotFound
+    NotVerified
+    HID_Mismatch
+    Expired
+    Invalidated
 End Enum
