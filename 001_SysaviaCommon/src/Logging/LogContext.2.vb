@@ -159,7 +159,7 @@ Namespace Logging
         Public Function LogMethodAsync(logger As AdvancedLogger, ByVal methodStr As String) As LogContext
             ' Task.CurrentId is used as the thread name. It is Nothing when this is called outside
             ' a running task.
-            Return logger.logCore(LogVerbosity.method, methodStr, threadName:=Task.CurrentId)
+            Return logger.logCore(LogVerbosity.method, methodStr, threadName:=Task.CurrentId?.ToString)
         End Function
 
 
