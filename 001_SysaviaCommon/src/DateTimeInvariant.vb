@@ -28,6 +28,16 @@ Public Class DateTimeInvariant
     End Property
 
     Private Sub LoadString(dateString As String, Optional format As String = Nothing, Optional ci As CultureInfo = Nothing)
+        ' A given format is exact; else an ISO string is read invariantly, any other in the given
+        ' (or current) culture.
+        If format IsNot Nothing Then
+            _dateTime = Date.ParseExact(dateString, format, If(ci, CultureInfo.InvariantCulture), DateTimeStyles.RoundtripKind)
+        ElseIf isInvariantDateString(dateString) Then
+            _dateTime = Date.Parse(dateString, CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind)
+        Else
+            _dateTime = Date.Parse(dateString, If(ci, CultureInfo.CurrentCulture), DateTimeStyles.RoundtripKind)
+        End If
+        fixDateTime()
     End Sub
 
     Public Overloads Function ToString(Optional format As String = "G") As String
@@ -37,9 +47,12 @@ Public Class DateTimeInvariant
     End Function
 
     Private Function isInvariantDateString(dateString As String) As Boolean
+        Return Text.RegularExpressions.Regex.IsMatch(dateString, "^\d{4}-\d{2}-\d{2}")
     End Function
 
     Private Sub fixDateTime()
+        ' A string holding a UTC time ("...Z") is kept as the local time it stands for.
+        If _dateTime.Kind = DateTimeKind.Utc Then _dateTime = _dateTime.ToLocalTime()
     End Sub
 
 End Class

@@ -178,6 +178,7 @@ Public Class NetDrive
 
         Dim l As Char
         For Each l In "EFGHIJKLMNOPQRSTUVWXYZ"
+            If Not DriveLetter_IsFree(l & ":\", logger) Then Continue For
             ' Letter available.
             driveLetter = l
             logger.Info("NetDrive_GetFirstDriveLetterNotUsed() - Letter available")

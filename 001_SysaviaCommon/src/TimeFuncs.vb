@@ -164,7 +164,7 @@ Public Class TimeFuncs
         parts = parts.SkipWhile(Function(i) i.Item2 <= 0).Take(maxNrOfElements)
 
         ' The "s" is added only when the count is above 1, so 0 and 1 stay singular.
-        Dim f As Func(Of Tuple(Of TimeFuncs.TimeSpanElement, Integer), String) = Function(x) String.Concat(x.Item2, " ", x.Item1, If(x.Item2 > 1, "s", String.Empty))
+        Dim f As Func(Of Tuple(Of TimeFuncs.TimeSpanElement, Integer), String) = Function(x) String.Concat(CStr(x.Item2), " ", x.Item1.ToString(), If(x.Item2 > 1, "s", String.Empty))
         Dim str As String = String.Join(", ", parts.Select(f))
         Return str
     End Function

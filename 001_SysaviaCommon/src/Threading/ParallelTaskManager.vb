@@ -33,6 +33,7 @@ Public Class ParallelTaskManager
 
         ' Setup the Global Event Logger
         Me._globalEvtLogger = New ParallelTaskEventLogger()
+        AddHandler Me._globalEvtLogger.EventLogged, Sub(logType, msg, data) Me.OnTaskEventLogged(-1, New ParallelTaskLogEventArgs() With {.LogEventType = logType, .Message = msg, .Data = data})
     End Sub
 
     ' Methods
@@ -56,6 +57,7 @@ Public Class ParallelTaskManager
         ' missed. The lambdas capture id, so events keep that id even after ClearTasks.
         AddHandler evtLoggerInstance.ProgressReported, Sub(current, max) Me.OnTaskProgressReported(id, New ParallelTaskPrgressEventArgs() With {.Current = current, .Maximum = max})
         AddHandler evtLoggerInstance.EventLogged, Sub(logType, msg, data) Me.OnTaskEventLogged(id, New ParallelTaskLogEventArgs() With {.LogEventType = logType, .Message = msg, .Data = data})
+        newTask.ContinueWith(Sub(t) If t.IsFaulted Then Me.OnTaskFaulted(id, t.Exception.InnerException) Else Me.OnTaskCompleted(id))
 
         Return id
     End Function
@@ -69,6 +71,7 @@ Public Class ParallelTaskManager
                 ' Task.Start throws InvalidOperationException for a task already started, so
                 ' calling StartAll twice, or after Start, fails.
                 x.Value.Task.Start()
+                Me.OnTaskStarted(x.Key)
             Next
         End If
     End Sub
@@ -86,11 +89,13 @@ Public Class ParallelTaskManager
     End Function
 
     Public Sub Cancel(ByVal taskID As Integer)
-        Dim id = 1
-        Do While (taskID >= id AndAlso taskID >= Me._parallelTaskMap.Count)
+        ' The global id -1 cancels every task, then the group; any other id cancels that task.
+        Dim id = If(IsGlobalTask(taskID), 1, taskID)
+        Do While (id <= Me._parallelTaskMap.Count AndAlso (IsGlobalTask(taskID) OrElse id = taskID))
             Me.OnTaskCanceled(id)
             id += 1
         Loop
+        If IsGlobalTask(taskID) Then Me.OnTaskCanceled(taskID)
     End Sub
 
     'Blockers:
@@ -139,8 +144,10 @@ Public Class ParallelTaskManager
     End Property
 
     Private Function getTaskByID(ByVal index As Integer) As ParallelTaskInfo
-        'Not Implemented
-        Return Nothing
+        ' Nothing for an id that is not in the map.
+        Dim pti As ParallelTaskInfo = Nothing
+        Me._parallelTaskMap.TryGetValue(index, pti)
+        Return pti
     End Function
 
     Default Public ReadOnly Property Item(ByVal id As Integer) As ParallelTaskInfo
