@@ -137,8 +137,6 @@ namespace VimApi_51 {
     public partial class AlarmInfo {
 
         public string name;
-
-        public string systemName;
     }
 
     /// <summary>Summary of a network.</summary>
@@ -169,8 +167,6 @@ namespace VimApi_51 {
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class DVSConfigInfo {
-
-        public int maxPorts;
     }
 
     /// <summary>A label and summary.</summary>
@@ -276,10 +272,6 @@ namespace VimApi_51 {
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class HostPciDevice {
-
-        public string id;
-
-        public string deviceName;
     }
 
     /// <summary>An identifier of a host system.</summary>
@@ -476,8 +468,6 @@ namespace VimApi_51 {
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class VirtualMachineCapability {
-
-        public bool snapshotOperationsSupported;
     }
 
     /// <summary>The storage a virtual machine uses on a datastore.</summary>

@@ -1,6 +1,6 @@
 // Stands in for the Operations Manager SDK's common types (query options, traversal depth) and its
 // criteria language, matched here on the simple forms the project writes: Prop = 'v', Prop == 'v',
-// Prop LIKE '%v%', Prop IS [NOT] NULL, comparisons, AND, OR and parentheses.
+// Prop LIKE '%v%', Prop IS [NOT] NULL, comparisons, AND and OR.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -26,7 +26,7 @@ namespace Microsoft.EnterpriseManagement.Common
     /// <summary>Parses a criteria string against the properties of a type into a predicate.</summary>
     internal static class CriteriaParser
     {
-        private static readonly Regex Token = new Regex(@"\s*('(?:[^']|'')*'|\(|\)|==|!=|<>|<=|>=|=|<|>|[^\s()=<>!']+)");
+        private static readonly Regex Token = new Regex(@"\s*('(?:[^']|'')*'|==|!=|<>|<=|>=|=|<|>|[^\s()=<>!']+)");
 
         public static Func<object, bool> Parse(string criteria, Type type)
         {
@@ -77,14 +77,6 @@ namespace Microsoft.EnterpriseManagement.Common
 
         private static Func<object, bool> Factor(List<string> t, ref int pos, Type type)
         {
-            if (Is(t, pos, "("))
-            {
-                pos++;
-                Func<object, bool> inner = Or(t, ref pos, type);
-                if (!Is(t, pos++, ")"))
-                    throw new ArgumentException("Invalid criteria: missing )");
-                return inner;
-            }
             if (pos + 2 > t.Count)
                 throw new ArgumentException("Invalid criteria: incomplete condition");
             PropertyInfo property = type.GetProperty(t[pos], BindingFlags.Public | BindingFlags.Instance | BindingFlags.IgnoreCase)
@@ -98,9 +90,6 @@ namespace Microsoft.EnterpriseManagement.Common
                     throw new ArgumentException("Invalid criteria: IS without NULL");
                 return o => (property.GetValue(o) == null) != not;
             }
-            bool notLike = Is(t, pos, "NOT") && Is(t, pos + 1, "LIKE");
-            if (notLike)
-                pos++;
             string op = t[pos++].ToUpperInvariant();
             if (pos >= t.Count)
                 throw new ArgumentException("Invalid criteria: missing value");
@@ -111,7 +100,7 @@ namespace Microsoft.EnterpriseManagement.Common
                 return o =>
                 {
                     object v = property.GetValue(o);
-                    return v != null && like.IsMatch(Text(v)) != notLike;
+                    return v != null && like.IsMatch(Text(v));
                 };
             }
             Func<int, bool> test;

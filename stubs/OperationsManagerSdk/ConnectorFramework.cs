@@ -13,8 +13,6 @@ namespace Microsoft.EnterpriseManagement.ConnectorFramework
     public class ConnectorInfo
     {
         public string Name { get; set; }
-        public string DisplayName { get; set; }
-        public string Description { get; set; }
     }
 
     /// <summary>
@@ -23,8 +21,6 @@ namespace Microsoft.EnterpriseManagement.ConnectorFramework
     /// </summary>
     public class MonitoringConnectorSubscription
     {
-        public Guid Id { get; set; } = Guid.NewGuid();
-        public string DisplayName { get; set; }
         public Guid MonitoringConnectorId { get; set; }
         public string Criteria { get; set; }
     }
@@ -46,14 +42,10 @@ namespace Microsoft.EnterpriseManagement.ConnectorFramework
             _store = store;
             Id = id;
             Name = info.Name;
-            DisplayName = info.DisplayName ?? info.Name;
-            Description = info.Description;
         }
 
         public Guid Id { get; }
         public string Name { get; }
-        public string DisplayName { get; }
-        public string Description { get; }
         public bool Initialized { get; private set; }
 
         public void Initialize()

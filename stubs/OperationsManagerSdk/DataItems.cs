@@ -25,15 +25,12 @@ namespace Microsoft.EnterpriseManagement.Mom.Modules.DataItems
         {
         }
 
-        /// <param name="source">the data item this one was made from, if any (kept, not read)</param>
+        /// <param name="source">the data item this one was made from, if any (not read)</param>
         /// <param name="collections">the collections of values</param>
         public PropertyBagDataItem(DataItemBase source, Dictionary<string, Dictionary<string, object>> collections)
         {
-            Source = source;
             Collections = collections ?? throw new ArgumentNullException(nameof(collections));
         }
-
-        public DataItemBase Source { get; }
 
         public Dictionary<string, Dictionary<string, object>> Collections { get; } = new Dictionary<string, Dictionary<string, object>>();
 

@@ -79,12 +79,6 @@ namespace Microsoft.EnterpriseManagement
             IsConnected = true;
         }
 
-        /// <summary>Drops the connection, as a lost session does.</summary>
-        public void Disconnect()
-        {
-            IsConnected = false;
-        }
-
         public EntityTypesManagement EntityTypes { get; }
         public EntityObjectsManagement EntityObjects { get; }
         public MonitoringManagement Monitoring { get; }

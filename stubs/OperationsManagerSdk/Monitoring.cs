@@ -69,8 +69,6 @@ namespace Microsoft.EnterpriseManagement.Monitoring
         public Guid Id { get; set; } = Guid.NewGuid();
         public string Name { get; set; }
         public byte ResolutionState { get; set; }
-        public string Owner { get; set; }
-        public string TicketId { get; set; }
         public Guid? ConnectorId { get; internal set; }
         public DateTime LastModified { get; internal set; } = DateTime.UtcNow;
         public string LastModifiedBy { get; internal set; }
@@ -80,8 +78,6 @@ namespace Microsoft.EnterpriseManagement.Monitoring
         {
             Name = alert.Name;
             ResolutionState = alert.ResolutionState;
-            Owner = alert.Owner;
-            TicketId = alert.TicketId;
             ConnectorId = alert.ConnectorId;
             LastModified = alert.LastModified;
             LastModifiedBy = alert.LastModifiedBy;

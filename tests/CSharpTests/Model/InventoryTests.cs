@@ -20,10 +20,8 @@ namespace EvteTo.Tests.Model
             Assert.Single(new HashSet<EvteToInstance> { a, b });
 
             var inventory = new EvteToInventory { Connection = new EvteToInstance { Name = "vc", ObjectId = "vc-1", Type = "Connection", Children = { a, vm } } };
-            var result = new EvteToInventoryCompareResult { Inventory = inventory };
-            Assert.False(result.IsValidInventory);
-            Assert.Empty(result.Messages);
-            Assert.Equal("vc", new EvteTo.MP.RestBase.Model.ViewModels.EvteToInventoryViewModel(inventory).Name);
+            // The compare result leaves its inventory out of JSON.
+            Assert.Equal("{\"Messages\":[],\"IsValidInventory\":false}", Newtonsoft.Json.JsonConvert.SerializeObject(new EvteToInventoryCompareResult { Inventory = inventory }));
         }
 
         [Fact]

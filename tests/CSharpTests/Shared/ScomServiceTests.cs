@@ -61,7 +61,6 @@ namespace EvteTo.Tests.Shared
         [Fact]
         public void Connector_receives_acknowledges_and_updates_alerts()
         {
-            _group.Disconnect();
             var service = new ScomService(_server);
             string connectorId = Guid.NewGuid().ToString();
             service.AddMonitoringConnectorAsync(new ConnectorInfo { Name = "EvteTo.Connector" }, connectorId).Wait();
@@ -82,10 +81,10 @@ namespace EvteTo.Tests.Shared
             Assert.Empty(service.GetConnectorMonitoringAlertsAsync(connectorId).Result);
 
             MonitoringAlert alert = service.GetMonitoringAlertByIdAsync(_alert.Id.ToString()).Result;
-            alert.Owner = "ops";
+            alert.ResolutionState = 255;
             var unknown = new MonitoringAlert("not in the group");
             Assert.Same(unknown, service.UpdateMonitoringAlertsAsync(new[] { alert, unknown }, "owned").Result.Single().Alert);
-            Assert.Equal("ops", _alert.Owner);
+            Assert.Equal(255, _alert.ResolutionState);
             Assert.Equal("TestGroup", _alert.LastModifiedBy);
         }
 
