@@ -107,12 +107,6 @@ namespace VimApi_51 {
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class Event {
-
-        public int key;
-
-        public System.DateTime createdTime;
-
-        public string fullFormattedMessage;
     }
 
     /// <summary>The state of an alarm on an entity.</summary>
@@ -120,15 +114,9 @@ namespace VimApi_51 {
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class AlarmState {
 
-        public string key;
-
         public ManagedObjectReference entity;
 
-        public ManagedObjectReference alarm;
-
         public ManagedEntityStatus overallStatus;
-
-        public System.DateTime time;
     }
 
     /// <summary>The definition of an alarm.</summary>
@@ -144,10 +132,6 @@ namespace VimApi_51 {
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class NetworkSummary {
 
-        public ManagedObjectReference network;
-
-        public string name;
-
         public bool accessible;
     }
 
@@ -155,8 +139,6 @@ namespace VimApi_51 {
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class DVSSummary {
-
-        public string name;
 
         public string uuid;
 
@@ -169,18 +151,14 @@ namespace VimApi_51 {
     public partial class DVSConfigInfo {
     }
 
-    /// <summary>A label and summary.</summary>
+    /// <summary>The description of an element.</summary>
     [System.Xml.Serialization.XmlIncludeAttribute(typeof(ElementDescription))]
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class Description {
-
-        public string label;
-
-        public string summary;
     }
 
-    /// <summary>A label and summary of a keyed element.</summary>
+    /// <summary>The description of a keyed element, such as a health state (its key: green, yellow, red).</summary>
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class ElementDescription : Description {
@@ -210,8 +188,6 @@ namespace VimApi_51 {
 
         public int unitModifier;
 
-        public string baseUnits;
-
         public string sensorType;
     }
 
@@ -240,10 +216,6 @@ namespace VimApi_51 {
         public short numCpuPackages;
 
         public short numCpuCores;
-
-        public short numCpuThreads;
-
-        public long hz;
     }
 
     /// <summary>A physical network adapter.</summary>
@@ -252,8 +224,6 @@ namespace VimApi_51 {
     public partial class PhysicalNic {
 
         public string device;
-
-        public string mac;
 
         public PhysicalNicLinkInfo linkSpeed;
     }
@@ -264,8 +234,6 @@ namespace VimApi_51 {
     public partial class PhysicalNicLinkInfo {
 
         public int speedMb;
-
-        public bool duplex;
     }
 
     /// <summary>A PCI device of a host.</summary>
@@ -300,8 +268,6 @@ namespace VimApi_51 {
 
         public string key;
 
-        public string label;
-
         public bool running;
     }
 
@@ -323,18 +289,12 @@ namespace VimApi_51 {
         public string vendor;
 
         public string model;
-
-        public string cpuModel;
     }
 
     /// <summary>Summary of a datastore.</summary>
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class DatastoreSummary {
-
-        public string name;
-
-        public string url;
 
         public long capacity;
 
@@ -362,10 +322,6 @@ namespace VimApi_51 {
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class HostMountInfo {
 
-        public string path;
-
-        public bool mounted;
-
         public bool accessible;
     }
 
@@ -387,8 +343,6 @@ namespace VimApi_51 {
 
         public ManagedObjectReference snapshot;
 
-        public string name;
-
         [System.Xml.Serialization.XmlElementAttribute("childSnapshotList")]
         public VirtualMachineSnapshotTree[] childSnapshotList;
     }
@@ -399,8 +353,6 @@ namespace VimApi_51 {
     public partial class GuestInfo {
 
         public string toolsRunningStatus;
-
-        public string guestFullName;
 
         public string hostName;
 
@@ -432,18 +384,6 @@ namespace VimApi_51 {
         public string uuid;
 
         public string version;
-
-        public VirtualHardware hardware;
-    }
-
-    /// <summary>The virtual hardware of a virtual machine.</summary>
-    [System.SerializableAttribute()]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
-    public partial class VirtualHardware {
-
-        public int numCPU;
-
-        public int memoryMB;
     }
 
     /// <summary>Summary of a virtual machine's configuration.</summary>
@@ -451,15 +391,9 @@ namespace VimApi_51 {
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class VirtualMachineConfigSummary {
 
-        public string name;
-
-        public string vmPathName;
-
         public int memorySizeMB;
 
         public int numCpu;
-
-        public string guestId;
 
         public string guestFullName;
     }
@@ -474,12 +408,6 @@ namespace VimApi_51 {
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class VirtualMachineUsageOnDatastore {
-
-        public ManagedObjectReference datastore;
-
-        public long committed;
-
-        public long uncommitted;
     }
 
     /// <summary>Resource allocation of an entity.</summary>
@@ -516,32 +444,12 @@ namespace VimApi_51 {
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class VirtualMachineRuntimeInfo {
-
-        public ManagedObjectReference host;
-
-        public VirtualMachinePowerState powerState;
     }
 
     /// <summary>Summary of a virtual machine.</summary>
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class VirtualMachineSummary {
-
-        public VirtualMachineConfigSummary config;
-
-        public VirtualMachineQuickStats quickStats;
-    }
-
-    /// <summary>Quick statistics of a virtual machine.</summary>
-    [System.SerializableAttribute()]
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
-    public partial class VirtualMachineQuickStats {
-
-        public int overallCpuUsage;
-
-        public int guestMemoryUsage;
-
-        public int hostMemoryUsage;
     }
 
     /// <summary>The definition of a custom field.</summary>

@@ -13,14 +13,10 @@ namespace VimApi_51 {
         public string Value;
     }
 
-    /// <summary>The roots and managers the server names in answer to RetrieveServiceContent.</summary>
+    /// <summary>What RetrieveServiceContent gives: the server's description and its session manager.</summary>
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class ServiceContent {
-
-        public ManagedObjectReference rootFolder;
-
-        public ManagedObjectReference propertyCollector;
 
         public AboutInfo about;
 
@@ -35,41 +31,19 @@ namespace VimApi_51 {
         public string key;
 
         public string userName;
-
-        public string fullName;
-
-        public System.DateTime loginTime;
-
-        public string locale;
     }
 
-    /// <summary>Product description of a server or host (name, version, build, vendor, locale, OS type).</summary>
+    /// <summary>Product description of a server or host (full name, version, build, API version).</summary>
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class AboutInfo {
 
-        public string name;
-
         public string fullName;
-
-        public string vendor;
 
         public string version;
 
         public string build;
 
-        public string localeVersion;
-
-        public string localeBuild;
-
-        public string osType;
-
-        public string productLineId;
-
-        public string apiType;
-
         public string apiVersion;
-
-        public string instanceUuid;
     }
 }

@@ -9,7 +9,6 @@ namespace VCenterStandIn {
     using System.Net.Sockets;
     using System.Text;
     using System.Threading;
-    using System.Xml;
     using System.Xml.Linq;
 
     public class VCenterServer : IDisposable {
@@ -19,7 +18,6 @@ namespace VCenterStandIn {
         static readonly XNamespace Vim = "urn:vim25";
 
         readonly string _userName, _password;
-        readonly string _instanceUuid = Guid.NewGuid().ToString();
         readonly Dictionary<string, string> _sessions = new Dictionary<string, string>();
         readonly HttpListener _listener = new HttpListener();
         Thread _thread;
@@ -79,21 +77,11 @@ namespace VCenterStandIn {
                     case "RetrieveServiceContent":
                         if (!Is(target, "ServiceInstance", "ServiceInstance")) { Write(ctx, 500, NotFound(target)); return; }
                         body = new XElement(Vim + "returnval",
-                            Ref("rootFolder", "Folder", "group-d1"),
-                            Ref("propertyCollector", "PropertyCollector", "propertyCollector"),
                             new XElement(Vim + "about",
-                                Field("name", "VCenterStandIn"),
                                 Field("fullName", "VCenterStandIn 5.1.0"),
-                                Field("vendor", "stand-in"),
                                 Field("version", "5.1.0"),
                                 Field("build", "1"),
-                                Field("localeVersion", "INTL"),
-                                Field("localeBuild", "000"),
-                                Field("osType", Environment.OSVersion.Platform.ToString()),
-                                Field("productLineId", "vpx"),
-                                Field("apiType", "VirtualCenter"),
-                                Field("apiVersion", "5.1"),
-                                Field("instanceUuid", _instanceUuid)),
+                                Field("apiVersion", "5.1")),
                             Ref("sessionManager", "SessionManager", "SessionManager"));
                         break;
                     case "Login":
@@ -108,10 +96,7 @@ namespace VCenterStandIn {
                         ctx.Response.AppendHeader("Set-Cookie", SessionCookie + "=\"" + key + "\"; Path=/");
                         body = new XElement(Vim + "returnval",
                             Field("key", key),
-                            Field("userName", user),
-                            Field("fullName", user),
-                            Field("loginTime", XmlConvert.ToString(DateTime.UtcNow, XmlDateTimeSerializationMode.Utc)),
-                            Field("locale", (string)call.Element(Vim + "locale") ?? "en"));
+                            Field("userName", user));
                         break;
                     case "Logout":
                     case "TerminateSession":
