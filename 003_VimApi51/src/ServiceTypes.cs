@@ -33,7 +33,7 @@ namespace VimApi_51 {
         public string userName;
     }
 
-    /// <summary>Product description of a server or host (full name, version, build, API version).</summary>
+    /// <summary>Product description of a server or host (full name, version, build).</summary>
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:vim25")]
     public partial class AboutInfo {
@@ -43,7 +43,5 @@ namespace VimApi_51 {
         public string version;
 
         public string build;
-
-        public string apiVersion;
     }
 }

@@ -80,8 +80,7 @@ namespace VCenterStandIn {
                             new XElement(Vim + "about",
                                 Field("fullName", "VCenterStandIn 5.1.0"),
                                 Field("version", "5.1.0"),
-                                Field("build", "1"),
-                                Field("apiVersion", "5.1")),
+                                Field("build", "1")),
                             Ref("sessionManager", "SessionManager", "SessionManager"));
                         break;
                     case "Login":

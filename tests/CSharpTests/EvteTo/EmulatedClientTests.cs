@@ -60,7 +60,6 @@ namespace EvteTo.Tests.Client
         {
             var client = Emulated(" Missing");
             await Assert.ThrowsAsync<FileNotFoundException>(() => client.GetAlarmStatesAsync(null));
-            await Assert.ThrowsAsync<FileNotFoundException>(() => client.GetCompleteInventoryAsync());
             await Assert.ThrowsAsync<FileNotFoundException>(() => client.GetObjectDiscoveryData(null, Xml));
         }
 

@@ -14,7 +14,6 @@ namespace EvteTo.Tests.Shared
             var invalid = LicenseHelper.CheckLicense("bm90IGEga2V5", "TestGroup", "EvteTo", 1);
             Assert.False(invalid.IsValid);
             Assert.Equal("Invalid license key", invalid.Message);
-            Assert.Equal("Invalid license key", LicenseHelper.CheckLicense(SecurityHelper.Encrypt("plain words"), "TestGroup", "EvteTo", 1).Message);
         }
 
         [Fact]

@@ -25,7 +25,6 @@ namespace EvteTo.Tests.VimApi51
         public void RetrievesContentLogsInAndOut()
         {
             Assert.Equal("SessionManager", _content.sessionManager.type);
-            Assert.Equal("5.1", _content.about.apiVersion);
             var session = _service.Login(_content.sessionManager, "admin", "secret", "en");
             Assert.Equal("admin", session.userName);
             Assert.False(string.IsNullOrEmpty(session.key));
