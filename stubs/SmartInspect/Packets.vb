@@ -46,7 +46,6 @@ Namespace Gurock.SmartInspect
         Public Property AppName As String
         Public Property SessionName As String
         Public Property Title As String
-        Public Property HostName As String
         Public Property ProcessId As Integer
         Public Property ThreadId As Integer
         Public Property Color As Color

@@ -5,7 +5,6 @@
 Namespace Gurock.SmartInspect
 
     Public Class SmartInspect
-        Implements IDisposable
 
         Private Shared ReadOnly fileLock As New Object
 
@@ -37,10 +36,6 @@ Namespace Gurock.SmartInspect
                     packet.WriteTo(fs)
                 End Using
             End SyncLock
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Enabled = False
         End Sub
     End Class
 
@@ -115,8 +110,7 @@ Namespace Gurock.SmartInspect
         Private Sub SendLogEntry(type As LogEntryType, viewer As ViewerId, title As String, Optional data As String = Nothing)
             If Not Active Then Return
             Parent.SendPacket(New LogEntry With {.LogEntryType = type, .ViewerId = viewer, .AppName = Parent.AppName,
-                .SessionName = Name, .Title = title, .HostName = Parent.HostName, .Color = Color,
-                .ProcessId = Process.GetCurrentProcess.Id, .ThreadId = Threading.Thread.CurrentThread.ManagedThreadId,
+                .SessionName = Name, .Title = title, .Color = Color,
                 .Data = If(data Is Nothing, Nothing, Text.Encoding.UTF8.GetBytes(data))})
         End Sub
     End Class

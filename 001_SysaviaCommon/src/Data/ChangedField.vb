@@ -10,10 +10,6 @@ Public Class ChangedField
         Me.OldValue = oldValue
         Me.NewValue = newValue
     End Sub
-
-    Public Overrides Function ToString() As String
-        Return FieldName & ": " & If(OldValue, "<Nothing>").ToString & " -> " & If(NewValue, "<Nothing>").ToString
-    End Function
 End Class
 End Namespace
 

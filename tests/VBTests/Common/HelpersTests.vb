@@ -87,7 +87,7 @@ Namespace CommonTests
             item.Name = "b"
             item.Name = "b"
             item.Name = Nothing
-            Assert.Equal({"Name: a -> b", "Name: b -> <Nothing>"}, tracker.Changes.Select(Function(c) c.ToString()))
+            Assert.Equal({"Name: a -> b", "Name: b -> "}, tracker.Changes.Select(Function(c) $"{c.FieldName}: {c.OldValue} -> {c.NewValue}"))
             tracker.Dispose()
             item.Name = "c"
             Assert.Equal(2, tracker.Changes.Count())

@@ -12,8 +12,15 @@ Namespace CommonTests
         <Fact>
         Public Sub DriveLetters_FreeOnesFound()
             Dim letter As Char
-            Assert.True(NetDrive.DriveLetter_GetFirstNotUsed(letter, logger))
-            Assert.Equal("E"c, letter)
+            ' Here "E:\" is a folder of that name in the current folder: E counts as taken.
+            IO.Directory.CreateDirectory("E:\")
+            Try
+                Assert.True(NetDrive.DriveLetter_GetFirstNotUsed(letter, logger))
+                Assert.Equal("F"c, letter)
+            Finally
+                IO.Directory.Move("E:\", "E_taken") ' Mono deletes it only under a plain name
+                IO.Directory.Delete("E_taken")
+            End Try
             Assert.True(NetDrive.DriveLetter_IsFree("Q:\", logger))
             Assert.False(NetDrive.DriveLetter_IsFree(IO.Path.GetTempPath(), logger))
         End Sub

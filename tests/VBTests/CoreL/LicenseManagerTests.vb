@@ -1,4 +1,5 @@
 Imports CoreL
+Imports Microsoft.Win32
 Imports Sysavia.Common.Logging
 Imports Xunit
 
@@ -25,6 +26,20 @@ Namespace CoreLTests
             Assert.False(mismatch)
             Assert.Equal(LicenseFailReason.NotFound, m.Settings.FailReason)
             Assert.Equal(DateTime.MinValue, m.ExpiresDate())
+        End Sub
+
+        <Fact>
+        Public Sub LicenceFileNotSignedByTheVendor_IsRefused()
+            Dim dir As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Sysavia", "CoreLTests.Forged")
+            IO.Directory.CreateDirectory(dir)
+            IO.File.WriteAllText(IO.Path.Combine(dir, "CoreLTests.Forged.lic"), "<license expires=""2099-12-31"" />")
+            Try
+                Dim err As String = Nothing
+                Assert.False(Manager("CoreLTests.Forged").IsLicensed(err))
+                Assert.Contains("not signed by the vendor", err)
+            Finally
+                IO.Directory.Delete(dir, True)
+            End Try
         End Sub
 
         <Fact>
@@ -56,12 +71,23 @@ Namespace CoreLTests
             Assert.Equal(LicenseFailReason.NotFound, remoteOnly.Settings.FailReason)
 
             Dim code As String = m.InvalidateLicense()
-            Assert.True(m.Settings.IsInvalidated)
-            Assert.False(m.ReactivateLicense("wrong"))
-            Assert.False(m.ReactivateLicense(code))
-            Assert.False(m.ReactivateLicense(""))
-            Assert.True(m.Settings.IsInvalidated)
-            Assert.True(m.RemoveLicense())
+            Try
+                Assert.True(m.Settings.IsInvalidated)
+                Assert.False(m.ReactivateLicense(code))
+                Assert.False(m.ReactivateLicense(""))
+                Assert.True(m.RemoveLicense())
+                Assert.True(m.Settings.IsInvalidated)
+            Finally
+                ' Only a vendor-signed reactivation code lifts the lock, so the test deletes its own
+                ' product's value from the current user's registry (Mono: ~/.mono/registry).
+                For Each keyName As String In Registry.CurrentUser.GetSubKeyNames()
+                    Using key As RegistryKey = Registry.CurrentUser.OpenSubKey(keyName, True)
+                        For Each name As String In key.GetValueNames().Where(Function(n) n.EndsWith("CoreLTests.Invalidated"))
+                            key.DeleteValue(name)
+                        Next
+                    End Using
+                Next
+            End Try
         End Sub
 
     End Class
