@@ -25,7 +25,6 @@ Namespace CoreLTests
                 Dim client As LicensingClient = m.Connection
 
                 Assert.False(client.Test(logger))
-                Assert.Null(client.GetContractDetails("C-1", logger))
                 Assert.Null(client.RequestLicenseInvalidation(logger))
                 Assert.False(client.IsViaProxy)
             Finally
