@@ -39,6 +39,8 @@ Namespace CoreLTests
                 Assert.Contains("not signed by the vendor", err)
             Finally
                 IO.Directory.Delete(dir, True)
+                Dim parent As String = IO.Path.GetDirectoryName(dir)
+                If Not IO.Directory.EnumerateFileSystemEntries(parent).Any() Then IO.Directory.Delete(parent)
             End Try
         End Sub
 
