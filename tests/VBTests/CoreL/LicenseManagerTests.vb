@@ -1,5 +1,4 @@
 Imports CoreL
-Imports Microsoft.Win32
 Imports Sysavia.Common.Logging
 Imports Xunit
 
@@ -73,23 +72,11 @@ Namespace CoreLTests
             Assert.Equal(LicenseFailReason.NotFound, remoteOnly.Settings.FailReason)
 
             Dim code As String = m.InvalidateLicense()
-            Try
-                Assert.True(m.Settings.IsInvalidated)
-                Assert.False(m.ReactivateLicense(code))
-                Assert.False(m.ReactivateLicense(""))
-                Assert.True(m.RemoveLicense())
-                Assert.True(m.Settings.IsInvalidated)
-            Finally
-                ' Only a vendor-signed reactivation code lifts the lock, so the test deletes its own
-                ' product's value from the current user's registry (Mono: ~/.mono/registry).
-                For Each keyName As String In Registry.CurrentUser.GetSubKeyNames()
-                    Using key As RegistryKey = Registry.CurrentUser.OpenSubKey(keyName, True)
-                        For Each name As String In key.GetValueNames().Where(Function(n) n.EndsWith("CoreLTests.Invalidated"))
-                            key.DeleteValue(name)
-                        Next
-                    End Using
-                Next
-            End Try
+            Assert.True(m.Settings.IsInvalidated)
+            Assert.False(m.ReactivateLicense(code))
+            Assert.False(m.ReactivateLicense(""))
+            Assert.True(m.RemoveLicense())
+            Assert.True(m.Settings.IsInvalidated)
         End Sub
 
     End Class
