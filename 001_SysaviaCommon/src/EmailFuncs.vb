@@ -11,6 +11,7 @@ Public Class EmailFuncs
     Public Shared Function Send(ByRef ToEmail As String, htmlMsg As String, subject As String, user As String, password As String, fromAddr As String, uploadDirPath As String, _
                                         emailServerHost As String, emailServerPort As String, authBefore As Boolean, useSSL As Boolean, ByRef err As String, logger As AdvancedLogger, Optional ByRef CCemail As String = "", Optional ByRef BCCemail As String = "", _
                                            Optional ByVal attachments As String = "", Optional isHtml As Boolean = True) As Boolean
+        err = ""
         Try
             Using msg As New MailMessage()
                 msg.From = New MailAddress(fromAddr)

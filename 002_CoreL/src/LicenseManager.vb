@@ -31,9 +31,10 @@ Public Class LicenseManager
 
     Public Property SILogger As AdvancedLogger Implements ILoggerHost.SILogger
         Get
-            Return Nothing
+            Return Me.logger
         End Get
         Set(ByVal value As AdvancedLogger)
+            Me.logger = value
         End Set
     End Property
 

@@ -23,7 +23,7 @@ Module Program
         Dim logger As New AdvancedLogger("WinFormsExample")
         Dim ok = False
         Dim form As New Form With {.Text = "001 WinForms example", .Width = 320, .Height = 260}
-        Dim bar As New TextBar With {.Dock = DockStyle.Bottom, .Height = 40, .SILogger = logger}
+        Dim bar As New TextBar With {.Dock = DockStyle.Bottom, .Height = 70, .SILogger = logger}
         Dim combo As New ComboBox With {.Dock = DockStyle.Top}
         Dim panel As New Panel With {.Dock = DockStyle.Fill}
         form.Controls.AddRange({panel, combo, bar})

@@ -1,6 +1,6 @@
 // Stands in for the Operations Manager SDK's common types (query options, traversal depth) and its
 // criteria language, matched here on the simple forms the project writes: Prop = 'v', Prop == 'v',
-// Prop LIKE '%v%', Prop IS [NOT] NULL, Prop < v, AND and OR.
+// Prop LIKE '%v%', Prop IS [NOT] NULL, AND and OR.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -26,7 +26,7 @@ namespace Microsoft.EnterpriseManagement.Common
     /// <summary>Parses a criteria string against the properties of a type into a predicate.</summary>
     internal static class CriteriaParser
     {
-        private static readonly Regex Token = new Regex(@"\s*('(?:[^']|'')*'|==|=|<|[^\s()=<>!']+)");
+        private static readonly Regex Token = new Regex(@"\s*('(?:[^']|'')*'|==|=|[^\s()=<>!']+)");
 
         public static Func<object, bool> Parse(string criteria, Type type)
         {
@@ -107,7 +107,6 @@ namespace Microsoft.EnterpriseManagement.Common
             switch (op)
             {
                 case "=": case "==": test = c => c == 0; break;
-                case "<": test = c => c < 0; break;
                 default: throw new ArgumentException("Invalid criteria: unknown operator " + op);
             }
             return o =>

@@ -177,12 +177,11 @@ namespace Microsoft.EnterpriseManagement
                     MonitoringAlert stored = _store.Alerts.FirstOrDefault(a => a.Id == alert.Id);
                     if (stored == null)
                     {
-                        failures.Add(new MonitoringAlertUpdateFailure(alert, new ObjectNotFoundException("No alert with id " + alert.Id)));
+                        failures.Add(new MonitoringAlertUpdateFailure(alert));
                         continue;
                     }
                     if (!ReferenceEquals(stored, alert))
                         stored.CopyFrom(alert);
-                    stored.LastModified = DateTime.UtcNow;
                     stored.LastModifiedBy = connector?.Name ?? _store.Name;
                     if (connector != null)
                         stored.ConnectorId = connector.Id;

@@ -51,7 +51,7 @@ namespace Microsoft.EnterpriseManagement.Monitoring
         internal override bool Matches(MonitoringObject item) => item.ClassId == _classId && base.Matches(item);
     }
 
-    /// <summary>An alert; ConnectorId, LastModified(By) and Comments are set when it is updated.</summary>
+    /// <summary>An alert; ConnectorId, LastModifiedBy and Comments are set when it is updated.</summary>
     public class MonitoringAlert
     {
         public MonitoringAlert(string name)
@@ -70,7 +70,6 @@ namespace Microsoft.EnterpriseManagement.Monitoring
         public string Name { get; set; }
         public byte ResolutionState { get; set; }
         public Guid? ConnectorId { get; internal set; }
-        public DateTime LastModified { get; internal set; } = DateTime.UtcNow;
         public string LastModifiedBy { get; internal set; }
         public List<string> Comments { get; } = new List<string>();
 
@@ -79,7 +78,6 @@ namespace Microsoft.EnterpriseManagement.Monitoring
             Name = alert.Name;
             ResolutionState = alert.ResolutionState;
             ConnectorId = alert.ConnectorId;
-            LastModified = alert.LastModified;
             LastModifiedBy = alert.LastModifiedBy;
         }
     }
@@ -97,16 +95,14 @@ namespace Microsoft.EnterpriseManagement.Monitoring
         public string Name { get; set; }
     }
 
-    /// <summary>An alert that an update could not save, with the reason.</summary>
+    /// <summary>An alert that an update could not save.</summary>
     public class MonitoringAlertUpdateFailure
     {
-        public MonitoringAlertUpdateFailure(MonitoringAlert alert, Exception exception)
+        public MonitoringAlertUpdateFailure(MonitoringAlert alert)
         {
             Alert = alert;
-            Exception = exception;
         }
 
         public MonitoringAlert Alert { get; }
-        public Exception Exception { get; }
     }
 }

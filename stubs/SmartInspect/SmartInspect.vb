@@ -74,6 +74,9 @@ Namespace Gurock.SmartInspect
         Public Sub LogException(ex As Exception, Optional title As String = Nothing)
             SendLogEntry(LogEntryType.Error, ViewerId.Data, If(title, ex.GetType.Name & ": " & ex.Message), ex.ToString)
         End Sub
+        Public Sub LogCustomText(title As String, text As String, entryType As LogEntryType, viewer As ViewerId)
+            SendLogEntry(entryType, viewer, title, text)
+        End Sub
         Public Sub LogText(title As String, text As String)
             SendLogEntry(LogEntryType.Text, ViewerId.Data, title, text)
         End Sub

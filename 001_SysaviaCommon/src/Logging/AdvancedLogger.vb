@@ -133,7 +133,9 @@ Public Class AdvancedLogger
         If IO.File.Exists(si.FileName) Then IO.File.Delete(si.FileName)
     End Sub
     Public Function LogException(ex As Exception, Optional MethodStr As String = "notset") As Exception
-        If IsLoggerEnabled() Then currentSession.LogException(ex, If(MethodStr = "notset", Nothing, ToSecureLogString(MethodStr & ": " & ex.GetType.Name & ": " & ex.Message)))
+        ' Title and data are masked, so no password of the exception's message reaches the file.
+        If IsLoggerEnabled() Then currentSession.LogCustomText(ToSecureLogString(If(MethodStr = "notset", "", MethodStr & ": ") & ex.GetType.Name & ": " & ex.Message),
+                                                              ToSecureLogString(ex.ToString), LogEntryType.Error, ViewerId.Data)
         Return ex
     End Function
 

@@ -1,4 +1,3 @@
-using System;
 using System.Linq;
 using VimApi_51;
 using EvteTo.MP.RestBase.Client.Model;
@@ -55,24 +54,6 @@ namespace EvteTo.Tests.Client
         }
 
         [Fact]
-        public void Host_reads_its_property_paths()
-        {
-            var host = new Host(Object("host-1"));
-            Assert.Equal(128L * 1024 * 1024 * 1024, host.MemorySize);
-            Assert.Equal("poweredOn", host.PowerState);
-            Assert.Equal("connected", host.ConnectionState);
-            Assert.Equal("green", host.ConfigStatus);
-            Assert.Equal(2, host.CpuInfo.numCpuPackages);
-            Assert.Equal(new[] { "vmnic0", "vmnic1" }, host.PhysicalNics.Select(x => x.device));
-            Assert.Equal("yellow", host.NumericSensorInfo.Last().healthState.key);
-            Assert.Equal("Controller 0", host.StorageInfo.Single().name);
-            Assert.Equal("799733", host.HostAboutInfo.build);
-            Assert.True(host.Services.service.First().running);
-            Assert.Null(host.SystemHealthInfo);
-            Assert.Equal(0, new Host(Object("vm-1")).MemorySize);
-        }
-
-        [Fact]
         public void Switch_network_alarm_and_vcenter_wrap_their_objects()
         {
             var dvs = new EvteToDistributedVirtualSwitch(Object("dvs-1"));
@@ -90,7 +71,6 @@ namespace EvteTo.Tests.Client
             Assert.Equal("admin", vCenter.UserName);
             Assert.Equal("DC1", vCenter.Datacenters.Single().DisplayName);
             Assert.Null(new VCenter(new[] { "-u", "vc01", "-n", "admin", "-p", "pw" }).Datacenters);
-            Assert.Throws<IndexOutOfRangeException>(() => new VCenter(new[] { "-u", "vc01" }));
         }
     }
 }

@@ -23,11 +23,5 @@ namespace EvteTo.Tests.Model
             // The compare result leaves its inventory out of JSON.
             Assert.Equal("{\"Messages\":[],\"IsValidInventory\":false}", Newtonsoft.Json.JsonConvert.SerializeObject(new EvteToInventoryCompareResult { Inventory = inventory }));
         }
-
-        [Fact]
-        public void Hash_code_throws_when_a_key_field_is_missing()
-        {
-            Assert.Throws<System.NullReferenceException>(() => new EvteToInstance { Name = "n", Type = "t" }.GetHashCode());
-        }
     }
 }

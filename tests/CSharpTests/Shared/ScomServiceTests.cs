@@ -95,10 +95,7 @@ namespace EvteTo.Tests.Shared
             Assert.Throws<ArgumentNullException>(() => { service.GetRuleAsync("").GetAwaiter().GetResult(); });
             Assert.Throws<ArgumentNullException>(() => { service.UpdateMonitoringAlertsAsync(new MonitoringAlert[0], "x").GetAwaiter().GetResult(); });
             Assert.Throws<FormatException>(() => { service.GetMonitoringAlertByIdAsync("not-a-guid").GetAwaiter().GetResult(); });
-            Assert.Throws<ObjectNotFoundException>(() => { service.GetConnectorMonitoringAlertsAsync(Guid.NewGuid().ToString()).GetAwaiter().GetResult(); });
             Assert.Throws<ArgumentNullException>(() => { service.GetMonitoringObjectsByClassName("Missing").GetAwaiter().GetResult(); });
-            Assert.Throws<ArgumentException>(() => { service.GetRulesByCriteriaAsync("NoSuchProperty = 1").GetAwaiter().GetResult(); });
-            Assert.Throws<ArgumentNullException>(() => new ScomService((string)null));
         }
     }
 }

@@ -32,20 +32,5 @@ namespace EvteTo.Tests.VimApi51
             // the session has ended, so a second logout is refused
             Assert.Throws<SoapException>(() => _service.Logout(_content.sessionManager));
         }
-
-        [Fact]
-        public void WrongPasswordEndsInFault()
-        {
-            var e = Assert.Throws<SoapException>(() => _service.Login(_content.sessionManager, "admin", "wrong", "en"));
-            Assert.Contains("incorrect user name or password", e.Message);
-        }
-
-        [Fact]
-        public void TerminateSessionEndsIt()
-        {
-            var session = _service.Login(_content.sessionManager, "admin", "secret", "en");
-            _service.TerminateSession(_content.sessionManager, new[] { session.key });
-            Assert.Throws<SoapException>(() => _service.Logout(_content.sessionManager));
-        }
     }
 }

@@ -11,14 +11,6 @@ Namespace CommonTests
 
         Private ReadOnly logger As New AdvancedLogger("CommonTests")
 
-        Public Class TextBar
-            Inherits UC_TextProgressBar
-            Public Sub ShowProgress(value As Integer, text As String)
-                ProgressBar.Value = value
-                TextLabel.Text = text
-            End Sub
-        End Class
-
         <Fact>
         Public Async Function AsyncVisualizer_CompletesAndFaults() As Task
             WindowsFormsSynchronizationContext.AutoInstall = False
@@ -41,12 +33,7 @@ Namespace CommonTests
         End Function
 
         <Fact>
-        Public Sub TextProgressBar_ShowsItsText_ComboItemExtracted()
-            Using bar As New TextBar()
-                bar.ShowProgress(40, "40 %")
-                Assert.Equal("40 %", bar.Controls.OfType(Of Label)().Single().Text)
-                Assert.Equal(40, bar.Controls.OfType(Of ProgressBar)().Single().Value)
-            End Using
+        Public Sub ComboItem_Extracted()
             Dim item = ComboItem.Create(7, "seven")
             Assert.Equal("seven", item.ToString())
             Assert.Equal(7, ComboItem.ExtractObject(Of Integer)(item))

@@ -16,7 +16,7 @@ Namespace Logging
             logger.EnterMethod("Save", "order", "new", "password=secret1", "id=7")
             logger.Warning("disk almost full")
             logger.Error("order rejected")
-            logger.LogException(New InvalidOperationException("no stock"))
+            logger.LogException(New InvalidOperationException("no stock, password=secret1"))
             logger.LeaveMethod(True)
             Return file
         End Function
@@ -36,7 +36,7 @@ Namespace Logging
 
             Assert.Equal({"EnterMethod", "Warning", "Error", "Error", "LeaveMethod"}, entries.Select(Function(e) e.LogEntryType.ToString))
             Assert.Equal("order.Save(password=*****, id=7) [new]", entries(0).Title)
-            Assert.Equal("InvalidOperationException: no stock", entries(3).Title)
+            Assert.Equal("InvalidOperationException: no stock, password=*****", entries(3).Title)
             Assert.StartsWith("order.Save(password=*****, id=7) [new] - succeeded (", entries(4).Title)
             Assert.Equal({"EnterMethod", "LeaveMethod"}, packets.OfType(Of ProcessFlow).Select(Function(p) p.ProcessFlowType.ToString))
             Assert.DoesNotContain("secret1", System.IO.File.ReadAllText(file))

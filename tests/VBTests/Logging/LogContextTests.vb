@@ -4,12 +4,6 @@ Imports Xunit
 
 Namespace Logging
     Public Class LogContextTests
-        Private Class Host
-            Implements ILoggerHost
-            Public Property LoggerSuppressed As Boolean Implements ILoggerHost.LoggerSuppressed
-            Public Property SILogger As AdvancedLogger Implements ILoggerHost.SILogger
-        End Class
-
         Private Shared Function LeftMethods(file As String) As List(Of String)
             Return AdvancedLoggerTests.ReadEntries(file).OfType(Of LogEntry).
                 Where(Function(e) e.LogEntryType = LogEntryType.LeaveMethod).Select(Function(e) e.Title).ToList
@@ -42,7 +36,8 @@ Namespace Logging
         <Fact>
         Public Sub HostLogsThroughItsLoggerUnlessSuppressed()
             Dim file = AdvancedLoggerTests.NewLogFile()
-            Dim h As New Host With {.SILogger = New AdvancedLogger("HostTests", file)}
+            ' The licence manager is an ILoggerHost that logs through the logger it was made with.
+            Dim h As New CoreL.LicenseManager("HostTests", New AdvancedLogger("HostTests", file), Nothing, Nothing)
 
             Using ctx = h.LogMethod("Run")
             End Using
@@ -52,8 +47,8 @@ Namespace Logging
 
             Dim left = LeftMethods(file)
             Assert.Equal(2, left.Count)
-            Assert.StartsWith("Host.Run() (", left(0))
-            Assert.StartsWith("Host.Items() (", left(1))
+            Assert.StartsWith("LicenseManager.Run() (", left(0))
+            Assert.StartsWith("LicenseManager.Items() (", left(1))
             Assert.Equal("List(Of Int32)", GetType(List(Of Integer)).ToLogFriendlyName)
         End Sub
     End Class
