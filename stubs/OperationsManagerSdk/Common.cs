@@ -103,16 +103,12 @@ namespace Microsoft.EnterpriseManagement.Common
                     return v != null && like.IsMatch(Text(v));
                 };
             }
-            Func<int, bool> test;
-            switch (op)
-            {
-                case "=": case "==": test = c => c == 0; break;
-                default: throw new ArgumentException("Invalid criteria: unknown operator " + op);
-            }
+            if (op != "=" && op != "==")
+                throw new ArgumentException("Invalid criteria: unknown operator " + op);
             return o =>
             {
                 object v = property.GetValue(o);
-                return v != null && test(Compare(v, value));
+                return v != null && Compare(v, value) == 0;
             };
         }
 
