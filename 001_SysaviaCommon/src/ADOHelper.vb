@@ -13,8 +13,8 @@ Partial Public Class ADOHelper
     Friend CurrentConnection As SqlConnection
     Friend CurrentTransaction As SqlTransaction
     ''' <summary>
-    ''' True only when the latest OpenConnection call opened a connection itself. CloseConnection
-    ''' relies on this, so a caller that reused an existing connection does not close it.
+    ''' True once this helper has opened CurrentConnection itself; reusing that connection leaves it
+    ''' True, so CloseConnection closes what this helper opened.
     ''' </summary>
     Public IsNewConnection As Boolean = True
     Public CommandTimeOut As Integer = 60
@@ -31,11 +31,10 @@ Partial Public Class ADOHelper
     ''' <param name="useOtherConnectionString">Pas utilisé.</param>
     ''' <param name="useOtherTransaction">Pas utilisé.</param>
     Public Sub OpenConnection(Optional ByVal retrieveExistantIfExists As Boolean = True, Optional ByVal useOtherConnectionString As Boolean = False, Optional ByVal useOtherTransaction As Boolean = False)
-        ' With reuse allowed, any existing connection object is handed back as is. Its state is
-        ' not checked here.
-        If retrieveExistantIfExists AndAlso CurrentConnection IsNot Nothing Then
+        ' With reuse allowed, an existing connection that is not closed is handed back as is; a
+        ' closed one is replaced by a new, opened connection.
+        If retrieveExistantIfExists AndAlso CurrentConnection IsNot Nothing AndAlso CurrentConnection.State <> ConnectionState.Closed Then
             'Ne pas créer une nouvelle connexion.
-            IsNewConnection = False
             Return
         End If
 
@@ -53,8 +52,8 @@ Partial Public Class ADOHelper
     ''' on la ferme à la fin.
     ''' </summary>
     Public Sub CloseConnection()
-        ' Closes only a connection opened by the most recent OpenConnection. The CurrentConnection
-        ' reference is kept afterwards.
+        ' Closes only a connection this helper opened. The CurrentConnection reference is kept
+        ' afterwards, and the next OpenConnection opens a new one.
         If CurrentConnection IsNot Nothing AndAlso IsNewConnection Then
             CurrentConnection.Close()
         End If

@@ -59,6 +59,7 @@ Public Class CLIProcess
 
             'Start
             myProcess.Start()
+            onStarted?.Invoke()
 
             'Read StdOutput
             Me.logger.Info("CLIProcess.RunCommandWaitExit() - Beginning standard output read with OutputDataReceivedEventHandler")

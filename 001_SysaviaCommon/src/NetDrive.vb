@@ -29,7 +29,7 @@ Public Class NetDrive
     ''' </summary>
     Public Declare Ansi Function WNetAddConnection2 Lib "mpr.dll" Alias "WNetAddConnection2A" (ByRef lpNetResource As NETRESOURCE, <MarshalAs(UnmanagedType.LPStr)> lpPassword As String, <MarshalAs(UnmanagedType.LPStr)> lpUserName As String, dwFlags As Integer) As Integer
 
-    Public Declare Ansi Function WNetCancelConnection2 Lib "mpr.dll" Alias "WNetCancelConnection2A" (lpName As String, dwFlags As Long, fForce As Long) As Long
+    Public Declare Ansi Function WNetCancelConnection2 Lib "mpr.dll" Alias "WNetCancelConnection2A" (lpName As String, dwFlags As Integer, fForce As Integer) As Integer
 #End Region
 
     ''' <summary>
@@ -48,12 +48,6 @@ Public Class NetDrive
                                    logger As AdvancedLogger
                                    ) As Boolean
         Const ERROR_SUCCESS As Integer = 0
-
-        ' One trailing "$" is stripped before use, e.g. "abc$" becomes "abc" and "abc$$" becomes
-        ' "abc$".
-        If password.EndsWith("$") Then
-            password = password.Substring(0, password.Length - 1)
-        End If
 
         ' set up the NETRESOURCE object struct
         Dim ns As New NETRESOURCE

@@ -184,7 +184,7 @@ Namespace Logging
                 resultStr = items.Dump(textSelector, delimiter, excludeNulls)
             Else
                 items = items.Take(maxDisplayCount)
-                resultStr = items.Dump(textSelector, delimiter)
+                resultStr = items.Dump(textSelector, delimiter, excludeNulls)
                 resultStr = resultStr & " and more (" & itemsCountstr & ")"
             End If
 
@@ -291,10 +291,10 @@ Namespace Logging
             If action Is Nothing Then
                 description = callerMethodName & " "
             Else
-                ' action.Target is Nothing for a delegate to a Shared method, so action must point
-                ' to an instance method. Example with action Nothing: caller "Load" and
+                ' action.Target is Nothing for a delegate to a Shared method, which is named by its
+                ' declaring type. Example with action Nothing: caller "Load" and
                 ' ignoreLoggingOptions True give "ExecuteSilent Load ".
-                description = callerMethodName & "-> " & action.Target.GetType.FullName.Replace(action.Method.Name, "") & ": " & action.Method.Name & " "
+                description = callerMethodName & "-> " & If(action.Target Is Nothing, action.Method.DeclaringType, action.Target.GetType).FullName.Replace(action.Method.Name, "") & ": " & action.Method.Name & " "
             End If
 
             Return methodNameIn & " " & description

@@ -162,21 +162,25 @@ Namespace Logging
                     Dim count = reader.BaseStream.Length - reader.BaseStream.Position
 
                     ' PACKET_HEADER is 6 bytes: an Int16 type and an Int32 size. A size larger
-                    ' than the bytes left ends reading, so a truncated last packet is dropped
-                    ' without an error.
+                    ' than the bytes left after the header ends reading, so a truncated last
+                    ' packet is dropped without an error.
                     While count >= SmartInspectPacketReader.PACKET_HEADER
                         Dim type As Short = reader.ReadInt16()
                         Dim size As Integer = reader.ReadInt32()
 
-                        If size > count Then
+                        If size > count - SmartInspectPacketReader.PACKET_HEADER Then
                             Exit While
                         End If
 
-                        ' For known types the parser advances the stream itself and size is not
-                        ' used. Each parser must read exactly the packet body, or the next header
-                        ' is read from the wrong offset. Unknown types are skipped by size bytes.
+                        ' For known types the parser advances the stream itself. Each parser must
+                        ' read exactly the packet body, or the next header is read from the wrong
+                        ' offset; a parser that gives Nothing (a log entry of an unknown viewer)
+                        ' stops early, so the rest of its body is skipped by size. Unknown types
+                        ' are skipped by size bytes.
+                        Dim bodyStart = reader.BaseStream.Position
                         If ReadPacket(reader, type, size, Packet, logger) Then
                             Packets.Add(Packet)
+                            If Packet Is Nothing Then reader.BaseStream.Position = bodyStart + size
                         Else
                             reader.BaseStream.Position += size
                         End If
@@ -304,7 +308,8 @@ Namespace Logging
             ' For a workaround, see SI-92
 
             If Not LogEntryReader.IsValidViewer(logEntry.ViewerId) Then
-                ' An unknown viewer id gives Nothing; ReadPacket still reports success.
+                ' An unknown viewer id gives Nothing; ReadPacket still reports success, and
+                ' ReadPackets skips the rest of the body.
                 Return Nothing
             End If
 

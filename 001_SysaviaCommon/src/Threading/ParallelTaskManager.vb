@@ -43,13 +43,16 @@ Public Class ParallelTaskManager
         ' This logger reaches the task through its context. Its events are forwarded to viewers
         ' under this task's id.
         Dim evtLoggerInstance = New ParallelTaskEventLogger()
+        ' Cancel sets this token: a task not yet running never runs, and a running one sees it in
+        ' its context.
+        Dim cancellation = New CancellationTokenSource()
 
         'Setup a new task (it is started later by Start/StartAll):
-        Dim newTask = New Task(Sub(state) action(DirectCast(state, ParallelTaskContext)), New ParallelTaskContext(id, evtLoggerInstance), TaskCreationOptions.LongRunning)
+        Dim newTask = New Task(Sub(state) action(DirectCast(state, ParallelTaskContext)), New ParallelTaskContext(id, evtLoggerInstance, cancellation.Token), cancellation.Token, TaskCreationOptions.LongRunning)
 
         ' Ids are Count + 1, so with three tasks the next id is 4. After ClearTasks the count is
         ' zero and ids restart at 1.
-        Me._parallelTaskMap.Add(id, New ParallelTaskInfo(newTask, name, evtLoggerInstance))
+        Me._parallelTaskMap.Add(id, New ParallelTaskInfo(newTask, name, evtLoggerInstance, cancellation))
 
         'Setup the task callback hanlders:
         Me.OnTaskAdded(id)
@@ -57,7 +60,7 @@ Public Class ParallelTaskManager
         ' missed. The lambdas capture id, so events keep that id even after ClearTasks.
         AddHandler evtLoggerInstance.ProgressReported, Sub(current, max) Me.OnTaskProgressReported(id, New ParallelTaskPrgressEventArgs() With {.Current = current, .Maximum = max})
         AddHandler evtLoggerInstance.EventLogged, Sub(logType, msg, data) Me.OnTaskEventLogged(id, New ParallelTaskLogEventArgs() With {.LogEventType = logType, .Message = msg, .Data = data})
-        newTask.ContinueWith(Sub(t) If t.IsFaulted Then Me.OnTaskFaulted(id, t.Exception.InnerException) Else Me.OnTaskCompleted(id))
+        newTask.ContinueWith(Sub(t) If t.IsFaulted Then Me.OnTaskFaulted(id, t.Exception.InnerException) Else If Not t.IsCanceled Then Me.OnTaskCompleted(id))
 
         Return id
     End Function
@@ -69,7 +72,9 @@ Public Class ParallelTaskManager
             'parallel
             For Each x In Me._parallelTaskMap
                 ' Task.Start throws InvalidOperationException for a task already started, so
-                ' calling StartAll twice, or after Start, fails.
+                ' calling StartAll twice, or after Start, fails. A task canceled before it started
+                ' is left out.
+                If x.Value.Task.IsCanceled Then Continue For
                 x.Value.Task.Start()
                 Me.OnTaskStarted(x.Key)
             Next
@@ -92,6 +97,7 @@ Public Class ParallelTaskManager
         ' The global id -1 cancels every task, then the group; any other id cancels that task.
         Dim id = If(IsGlobalTask(taskID), 1, taskID)
         Do While (id <= Me._parallelTaskMap.Count AndAlso (IsGlobalTask(taskID) OrElse id = taskID))
+            Me(id).Cancellation.Cancel()
             Me.OnTaskCanceled(id)
             id += 1
         Loop

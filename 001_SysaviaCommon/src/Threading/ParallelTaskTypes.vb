@@ -1,3 +1,5 @@
+Imports System.Threading
+
 Namespace Threading
 
 ''' <summary>Kind of an event a task logs through its ParallelTaskEventLogger.</summary>
@@ -7,27 +9,34 @@ Public Enum LogEventType
     [Error]
 End Enum
 
-''' <summary>A task registered in a ParallelTaskManager, with its name and event logger.</summary>
+''' <summary>A task registered in a ParallelTaskManager, with its name, event logger and cancellation.</summary>
 Public Class ParallelTaskInfo
     Public ReadOnly Property Task As Task
     Public ReadOnly Property Name As String
     Public ReadOnly Property EventLogger As ParallelTaskEventLogger
+    Public ReadOnly Property Cancellation As CancellationTokenSource
 
-    Public Sub New(task As Task, name As String, eventLogger As ParallelTaskEventLogger)
+    Public Sub New(task As Task, name As String, eventLogger As ParallelTaskEventLogger, cancellation As CancellationTokenSource)
         Me.Task = task
         Me.Name = name
         Me.EventLogger = eventLogger
+        Me.Cancellation = cancellation
     End Sub
 End Class
 
-''' <summary>What a running task's action receives: its id and the logger for its events and progress.</summary>
+''' <summary>
+''' What a running task's action receives: its id, the logger for its events and progress, and the
+''' token that ParallelTaskManager.Cancel sets.
+''' </summary>
 Public Class ParallelTaskContext
     Public ReadOnly Property TaskID As Integer
     Public ReadOnly Property EventLogger As ParallelTaskEventLogger
+    Public ReadOnly Property CancellationToken As CancellationToken
 
-    Public Sub New(taskID As Integer, eventLogger As ParallelTaskEventLogger)
+    Public Sub New(taskID As Integer, eventLogger As ParallelTaskEventLogger, cancellationToken As CancellationToken)
         Me.TaskID = taskID
         Me.EventLogger = eventLogger
+        Me.CancellationToken = cancellationToken
     End Sub
 End Class
 

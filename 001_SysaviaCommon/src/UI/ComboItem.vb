@@ -52,12 +52,12 @@ Public Class ComboItem
         ' Needs the exact generic type: a ComboItem(Of Object) holding a T fails this test.
         If Not TypeOf tag Is ComboItem(Of T) Then
 
-            Throw logger.LogException(
-                New ArgumentException(
+            Dim argEx As New ArgumentException(
                     $"tag object sent as parameter where conversion to ComboItem(of {GetType(T).FullName}) was expected." & vbCr &
                     " tag object was an instance of " & tag.GetType.FullName &
                     " tag object can can be converted to (of " & GetType(T).FullName &
-                    ") or to (of System.Object) but could not be converted to (of " & GetType(T).FullName & ")"))
+                    ") or to (of System.Object) but could not be converted to (of " & GetType(T).FullName & ")")
+            Throw If(logger Is Nothing, argEx, logger.LogException(argEx))
 
         End If
 

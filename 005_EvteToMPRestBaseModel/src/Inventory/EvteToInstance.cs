@@ -25,8 +25,8 @@ namespace EvteTo.MP.RestBase.Model.Inventory
 
         public override int GetHashCode()
         {
-            // Throws if Name, ObjectId or Type is null, though Equals accepts nulls for them.
-            return Name.GetHashCode() ^ ObjectId.GetHashCode() ^ Type.GetHashCode();
+            // A null Name, ObjectId or Type counts as 0, as Equals accepts nulls for them.
+            return (Name?.GetHashCode() ?? 0) ^ (ObjectId?.GetHashCode() ?? 0) ^ (Type?.GetHashCode() ?? 0);
         }
 
         public List<EvteToInstance> Children { get; set; } = new List<EvteToInstance>();

@@ -13,12 +13,13 @@ namespace EvteTo.MP.RestBase.Shared.Comparers
             if (ReferenceEquals(x, y))
                 return true;
 
-            // Check for inner items count
-            if (x.Value.Count != y.Value.Count)
+            // Check for key and inner items count
+            if (x.Key != y.Key || x.Value.Count != y.Value.Count)
                 return false;
 
-            // Item collections are equivalent, check values
-            if (!x.Value.SequenceEqual(y.Value, new EvteToDictionaryPropertyCollectionEqualityComparer())) return false;
+            // Item collections are equivalent, check values of the same key, whatever their order
+            var collectionComparer = new EvteToDictionaryPropertyCollectionEqualityComparer();
+            if (!x.Value.All(item => y.Value.TryGetValue(item.Key, out var other) && collectionComparer.Equals(item, new KeyValuePair<string, Dictionary<string, object>>(item.Key, other)))) return false;
 
             return true;
         }

@@ -7,6 +7,9 @@ namespace EvteTo.MP.RestBase.Shared.Comparers
     {
         public bool Equals(KeyValuePair<string, Dictionary<string, object>> x, KeyValuePair<string, Dictionary<string, object>> y)
         {
+            // Same key and as many properties, so every property of x found in y makes them equal
+            if (x.Key != y.Key || x.Value.Count != y.Value.Count)
+                return false;
             foreach (KeyValuePair<string, object> property in x.Value)
             {
                 if (!y.Value.ContainsKey(property.Key))

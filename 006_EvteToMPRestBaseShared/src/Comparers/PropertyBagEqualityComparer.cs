@@ -13,7 +13,7 @@ namespace EvteTo.MP.RestBase.Shared.Comparers
 
         public int GetHashCode(PropertyBagDataItem obj)
         {
-            return obj.GetHashCode();
+            return new PropertyBagPropertyCollectionEqualityComparer().GetHashCode(obj.Collections);
         }
     }
 }

@@ -48,7 +48,8 @@ namespace EvteTo.MP.RestBase.Shared.Comparers
 
         public int GetHashCode(Dictionary<string, Dictionary<string, object>> obj)
         {
-            return obj.GetHashCode();
+            // From the properties of the first collection, the ones Equals compares, in any order
+            return obj?.Values.FirstOrDefault()?.Aggregate(0, (hash, property) => hash ^ (property.Key.GetHashCode() * 31 + (property.Value?.GetHashCode() ?? 0))) ?? 0;
         }
     }
 }

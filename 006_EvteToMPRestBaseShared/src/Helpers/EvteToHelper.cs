@@ -95,7 +95,7 @@ namespace EvteTo.MP.RestBase.Shared.Helpers
             using (RegistryKey key = Registry.LocalMachine.OpenSubKey(path))
             {
                 if (key == null)
-                    return new object();
+                    return null;
                 return key.GetValue(property);
             }
         }

@@ -121,9 +121,9 @@ namespace EvteTo.MP.RestBase.Shared.Helpers
                 try
                 {
                     StringBuilder curstring = new StringBuilder();
-                    XmlReader xmlReader = propertyBagDataItem.GetItemXml();
-                    while (xmlReader.Read())
-                        curstring.AppendLine(xmlReader.ReadOuterXml());
+                    using (XmlReader xmlReader = propertyBagDataItem.GetItemXml())
+                        while (xmlReader.Read())
+                            curstring.AppendLine(xmlReader.ReadOuterXml());
                     resultstring.Append(curstring.ToString());
                 }
                 catch { }

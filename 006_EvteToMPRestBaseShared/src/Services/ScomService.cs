@@ -34,7 +34,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
         public ScomService(string managementServerName)
         {
             // The server name is kept so later calls can rebuild the management group when it is
-            // null; the settings constructor leaves this field null.
+            // null; the settings constructor leaves this field null and keeps its settings instead.
             _managementServerName = managementServerName ?? throw new ArgumentNullException(nameof(managementServerName));
             _managementGroup = new ManagementGroup(managementServerName);
         }
@@ -47,11 +47,8 @@ namespace EvteTo.MP.RestBase.Shared.Services
         {
             _managementGroupConnectionSettings = connectionSettings ?? throw new ArgumentNullException(nameof(connectionSettings));
 
-            // If connecting with the settings fails, the exception is swallowed and
-            // _managementGroup stays null. Every later call then tries new
-            // ManagementGroup(_managementServerName), but this constructor never sets
-            // _managementServerName, so that fallback receives null rather than the settings given
-            // here.
+            // If connecting with the settings fails, _managementGroup stays null. Every later call
+            // then connects again with these settings, and a failure there reaches its caller.
             try
             {
                 _managementGroup = new ManagementGroup(connectionSettings);
@@ -87,8 +84,11 @@ namespace EvteTo.MP.RestBase.Shared.Services
         /// <returns></returns>
         public Task<string> GetManagementGroupNameAsync()
         {
-            // Unlike the other lookups, this does not rebuild or reconnect first, so it throws
-            // NullReferenceException when the group was never created.
+            if (_managementGroup == null)
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+            if (!_managementGroup.IsConnected)
+                _managementGroup.Reconnect();
+
             return Task.FromResult(_managementGroup.Name);
         }
 
@@ -101,10 +101,10 @@ namespace EvteTo.MP.RestBase.Shared.Services
         /// </summary>
         public Task<IEnumerable<ManagementPackClass>> GetClassesAsync()
         {
-            // Each public call repeats this check: it rebuilds the group from the server name when
-            // it is missing and reconnects a dropped session before using it.
+            // Each public call repeats this check: it rebuilds the group from the settings or the
+            // server name when it is missing and reconnects a dropped session before using it.
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -127,7 +127,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
         public Task<IEnumerable<MonitoringAlertResolutionState>> GetResolutionStatesAsync()
         {
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -153,7 +153,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("rule id");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -175,7 +175,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("criteria");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -200,7 +200,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("alertId");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -220,7 +220,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
         public Task AddMonitoringConnectorAsync(ConnectorInfo connectorInfo, string connectorId)
         {
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -245,7 +245,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("connectorId");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -263,7 +263,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("subscription");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -284,7 +284,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("connector");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -305,7 +305,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException(nameof(connectorId));
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -329,7 +329,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException(nameof(connectorId));
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -349,7 +349,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("alert");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -372,7 +372,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("alerts");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -407,7 +407,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("Monitor id");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -430,7 +430,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("classId");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -451,7 +451,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("criteria");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -477,7 +477,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("monitoringObject");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -498,7 +498,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("className");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -522,7 +522,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("classId");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -545,7 +545,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("management pack class");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -569,7 +569,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("id");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -587,7 +587,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
         public Task<IEnumerable<Object>> SearchMonitorsAndRules(string searchValue)
         {
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -628,7 +628,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
         public IEnumerable<MonitoringObject> GetMonitoringObjectsByCriteria(string criteria, string classname)
         {
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -658,7 +658,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
         public IEnumerable<MonitoringObject> GetMonitoringObjectsByCriteria(MonitoringObjectCriteria criteria)
         {
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -686,7 +686,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("Classname");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -708,7 +708,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("Class name");
 
             if (_managementGroup == null)
-                _managementGroup = new ManagementGroup(_managementServerName);
+                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 

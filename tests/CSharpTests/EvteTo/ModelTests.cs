@@ -43,14 +43,20 @@ namespace EvteTo.Tests.Client
             Assert.Empty(off.CustomFields);
             Assert.Equal(VirtualMachinePowerState.poweredOff, off.PowerState);
 
-            // Current snapshot at the root: one; definitions without values: no fields.
+            // Current snapshot at the root: one; definitions without values: listed without one.
             var atRoot = new VirtualMachine(Content(
                 new DynamicProperty { name = "snapshot", val = new VirtualMachineSnapshotInfo { currentSnapshot = Snap("s1"), rootSnapshotList = new[] { new VirtualMachineSnapshotTree { snapshot = Snap("s1"), childSnapshotList = new[] { new VirtualMachineSnapshotTree { snapshot = Snap("s2") } } } } } },
                 new DynamicProperty { name = "availableField", val = new[] { new CustomFieldDef { key = 1, name = "Owner" } } },
                 new DynamicProperty { name = "runtime.powerState", val = "unknown" }));
             Assert.Equal(1, atRoot.RunningSnapshotCount);
-            Assert.Empty(atRoot.CustomFields);
+            Assert.Equal(new[] { "Owner=" }, atRoot.CustomFields.Select(x => x.nameField + "=" + x.valueField));
             Assert.Null(atRoot.PowerState);
+
+            // s1 -> (s2 -> s3, s4 -> s5): only the snapshots on the way to the current one count.
+            VirtualMachineSnapshotTree Tree(string id, params VirtualMachineSnapshotTree[] children) => new VirtualMachineSnapshotTree { snapshot = Snap(id), childSnapshotList = children };
+            var branches = new[] { Tree("s1", Tree("s2", Tree("s3")), Tree("s4", Tree("s5"))) };
+            foreach (var current in new[] { "s3", "s5" })
+                Assert.Equal(3, new VirtualMachine(Content(new DynamicProperty { name = "snapshot", val = new VirtualMachineSnapshotInfo { currentSnapshot = Snap(current), rootSnapshotList = branches } })).RunningSnapshotCount);
         }
 
         [Fact]

@@ -49,6 +49,7 @@ namespace EvteTo.Tests.Client
         {
             var profiler = new PerformanceProfiler();
             Assert.True(PerformanceCounterCategory.Exists("JalteVel"));
+            Assert.True(PerformanceCounterCategory.CounterExists("average time per operation base", "JalteVel")); // the average timer's base
             profiler.WritePerformanceCounter("JalteVel", "average time per operation", "discovery", 7);
             Assert.Equal(7, new PerformanceCounter("JalteVel", "average time per operation", "discovery", true).RawValue);
 

@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using System.Linq;
 using EvteTo.MP.RestBase.Shared.Comparers;
 using Microsoft.EnterpriseManagement.Mom.Modules.DataItems;
 using Xunit;
@@ -24,6 +25,9 @@ namespace EvteTo.Tests.Shared
             var extra = Bag(1);
             extra[""].Add("Extra", 1);
             Assert.False(collections.Equals(Bag(1), extra));
+
+            // Bags equal on their values share a hash, so duplicates are merged.
+            Assert.Single(new[] { new PropertyBagDataItem(null, Bag("green")), new PropertyBagDataItem(null, Bag("green")) }.Distinct(comparer));
         }
 
         [Fact]
@@ -31,11 +35,18 @@ namespace EvteTo.Tests.Shared
         {
             var comparer = new EvteToDictionaryEqualityComparer();
             var x = new KeyValuePair<string, Dictionary<string, Dictionary<string, object>>>("cred", Bag("green"));
-            Assert.True(comparer.Equals(x, new KeyValuePair<string, Dictionary<string, Dictionary<string, object>>>("other", Bag("green"))));
+            Assert.False(comparer.Equals(x, new KeyValuePair<string, Dictionary<string, Dictionary<string, object>>>("other", Bag("green"))));
             Assert.False(comparer.Equals(x, new KeyValuePair<string, Dictionary<string, Dictionary<string, object>>>("cred", Bag("red"))));
             var two = Bag("green");
             two.Add("h2", new Dictionary<string, object>());
             Assert.False(comparer.Equals(x, new KeyValuePair<string, Dictionary<string, Dictionary<string, object>>>("cred", two)));
+
+            // The same instances filled in another order are equal; an instance with a property more is not.
+            var reversed = new Dictionary<string, Dictionary<string, object>> { { "h2", new Dictionary<string, object>() }, { "", Bag("green")[""] } };
+            Assert.True(comparer.Equals(new KeyValuePair<string, Dictionary<string, Dictionary<string, object>>>("cred", two), new KeyValuePair<string, Dictionary<string, Dictionary<string, object>>>("cred", reversed)));
+            var more = Bag("green");
+            more[""].Add("Extra", 1);
+            Assert.False(comparer.Equals(x, new KeyValuePair<string, Dictionary<string, Dictionary<string, object>>>("cred", more)));
         }
     }
 }

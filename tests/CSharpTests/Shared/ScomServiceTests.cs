@@ -59,6 +59,16 @@ namespace EvteTo.Tests.Shared
         }
 
         [Fact]
+        public void A_failed_first_connect_is_tried_again_with_the_same_settings()
+        {
+            var settings = new ManagementGroupConnectionSettings(null);
+            var service = new ScomService(settings);
+            settings.ServerName = _server;
+            Assert.Equal("TestGroup", service.GetManagementGroupNameAsync().Result);
+            Assert.Equal(2, service.GetClassesAsync().Result.Count());
+        }
+
+        [Fact]
         public void Connector_receives_acknowledges_and_updates_alerts()
         {
             var service = new ScomService(_server);

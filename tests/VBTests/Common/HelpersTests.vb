@@ -78,6 +78,8 @@ Namespace CommonTests
         Public Sub ADOHelper_NoServer_ErrorReachesCaller()
             Dim ado As New ADOHelper(logger, $"Data Source=127.0.0.1,{EmailTests.FreePort()};Initial Catalog=x;User ID=u;Password=p;Connect Timeout=2")
             Assert.ThrowsAny(Of Exception)(Function() ado.ExecReader("SELECT @a", {New SqlClient.SqlParameter("@a", 1)}))
+            ' The connection left closed is opened again, so the next call meets the same failure.
+            Assert.IsType(Of SqlClient.SqlException)(Record.Exception(Function() ado.ExecReader("SELECT 1")))
         End Sub
 
         <Fact>

@@ -22,18 +22,70 @@ Namespace CommonTests
         End Function
 
         <Fact>
-        Public Sub Tasks_StartedOneCanceled_AllAwaited_ViewerLines()
+        Public Sub Tasks_OneCanceled_OthersStartedAndAwaited_ViewerLines()
             Dim m = Manager()
             Dim ids = Enumerable.Range(1, 3).Select(Function(n) m.AddNewTask(Sub(ctx) ctx.EventLogger.LogEvent(LogEventType.Info, "work " & ctx.TaskID), "task " & n)).ToList()
             Assert.Equal({1, 2, 3}, ids)
-            m.StartAll()
             m.Cancel(2)
-            m.WaitForCompletion()
+            m.StartAll()
+            Dim ex = Assert.Throws(Of ParallelTaskGroupException)(Sub() m.WaitForCompletion())
+            Assert.Equal("task 2", ex.CanceledTasks.Single().Name)
+            m.WaitForCompletion({m(1), m(3)})
             m.LogGlobalEvent(LogEventType.Info, "all done")
 
-            Assert.True(m.Tasks.All(Function(t) t.Task.IsCompleted))
-            Assert.Equal("task 2", m(2).Name)
-            Assert.Equal({"-1 Info all done", "1 Info work 1", "2 Info work 2", "2 Warning Task Cancelation Notice Recieved.", "3 Info work 3"}, Sorted())
+            Assert.Equal({"-1 Info all done", "1 Info work 1", "2 Warning Task Cancelation Notice Recieved.", "3 Info work 3"}, Sorted())
+        End Sub
+
+        ''' <summary>Records what the manager tells its viewers of each task.</summary>
+        Private Class RecordingViewer
+            Implements IParallelTaskViewer
+            Public ReadOnly Seen As New ConcurrentQueue(Of String)
+            Public Property TaskManager As ParallelTaskManager Implements IParallelTaskViewer.TaskManager
+            Public Sub OnAttached() Implements IParallelTaskViewer.OnAttached
+            End Sub
+            Public Sub OnDetached() Implements IParallelTaskViewer.OnDetached
+            End Sub
+            Public Sub OnTaskAdded(taskID As Integer) Implements IParallelTaskViewer.OnTaskAdded
+            End Sub
+            Public Sub OnTaskStarted(taskID As Integer) Implements IParallelTaskViewer.OnTaskStarted
+                Seen.Enqueue($"{taskID} started")
+            End Sub
+            Public Sub OnTaskCanceled(taskID As Integer) Implements IParallelTaskViewer.OnTaskCanceled
+                Seen.Enqueue($"{taskID} canceled")
+            End Sub
+            Public Sub OnTaskCompleted(taskID As Integer) Implements IParallelTaskViewer.OnTaskCompleted
+                Seen.Enqueue($"{taskID} completed")
+            End Sub
+            Public Sub OnTaskFaulted(taskID As Integer, exception As Exception) Implements IParallelTaskViewer.OnTaskFaulted
+                Seen.Enqueue($"{taskID} faulted {exception.Message}")
+            End Sub
+            Public Sub OnTaskEventLogged(taskID As Integer, logEvent As ParallelTaskLogEventArgs) Implements IParallelTaskViewer.OnTaskEventLogged
+            End Sub
+            Public Sub OnTaskProgress(taskID As Integer, progress As ParallelTaskPrgressEventArgs) Implements IParallelTaskViewer.OnTaskProgress
+            End Sub
+            Public Sub OnTasksCleared() Implements IParallelTaskViewer.OnTasksCleared
+            End Sub
+        End Class
+
+        <Fact>
+        Public Sub Viewers_AreToldOfStartsEndsAndFaults_ARunningTaskIsStopped()
+            Dim m As New ParallelTaskManager(logger)
+            Dim viewer As New RecordingViewer
+            m.AddViewer(viewer)
+            m.AddNewTask(Sub(ctx)
+                         End Sub)
+            m.AddNewTask(Sub(ctx) Throw New InvalidOperationException("boom"))
+            Dim running = m.AddNewTask(Sub(ctx)
+                                           ctx.CancellationToken.WaitHandle.WaitOne(10000)
+                                           ctx.CancellationToken.ThrowIfCancellationRequested()
+                                       End Sub)
+            m.StartAll()
+            m.Cancel(running)
+
+            Assert.Throws(Of AggregateException)(Sub() m(running).Task.Wait(10000))
+            Assert.True(m(running).Task.IsCanceled)
+            Threading.SpinWait.SpinUntil(Function() viewer.Seen.Count >= 6, 5000)
+            Assert.Equal({"1 completed", "1 started", "2 faulted boom", "2 started", "3 canceled", "3 started"}, viewer.Seen.OrderBy(Function(l) l, StringComparer.Ordinal))
         End Sub
 
         <Fact>

@@ -31,6 +31,8 @@ Namespace Logging
             Assert.StartsWith("Name() (", left(1))
             Assert.StartsWith("Scoped() (", left(2))
             Assert.StartsWith("Broken() - failed (", left(3))
+            ' A delegate to a Shared method has no target: its declaring type names it.
+            Assert.Equal("ExecuteSilent Load-> System.String: IsNullOrEmpty ", New Func(Of String, Boolean)(AddressOf String.IsNullOrEmpty).GetActionName(LogVerbosity.method, "Load", True))
         End Sub
 
         <Fact>

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports Gurock.SmartInspect
 Imports Sysavia.Common.Logging
 Imports Xunit
 
@@ -21,6 +22,19 @@ Namespace Logging
             Assert.Equal(2, count)
             Assert.Contains("2 error(s) found", html)
             Assert.Contains("no stock", html)
+        End Sub
+
+        <Fact>
+        Public Sub AnEntryOfAnUnknownViewerIsSkippedWhole()
+            Dim file = AdvancedLoggerTests.NewLogFile()
+            Dim logger As New AdvancedLogger("ReaderTests", file)
+            logger.currentSession.LogCustomText("odd viewer", "some data", LogEntryType.Message, CType(999, ViewerId))
+            logger.Error("after it")
+            Dim err As String = ""
+
+            Dim errors = SmartInspectLogFile.ReadToErrorsList(file, err, Nothing)
+            Assert.Equal("", err)
+            Assert.Contains("Title: after it", errors.Single())
         End Sub
 
         <Fact>

@@ -92,8 +92,8 @@ namespace EvteTo.MP.RestBase.Client.Model
 
         /// <summary>
         /// Walks the snapshot tree level by level, adding one for each matching snapshot at the
-        /// current level and, until a match is found, one for each snapshot that has children, then
-        /// descends into those children.
+        /// current level and, until a match is found, descends into the children of each snapshot,
+        /// adding one for each snapshot the match was found below.
         /// </summary>
         private void CountSnapshotsTillCurrent(IEnumerable<VirtualMachineSnapshotTree> input,
                                                ManagedObjectReference currentSnapshot)
@@ -112,17 +112,18 @@ namespace EvteTo.MP.RestBase.Client.Model
             }
 
             // Once foundIt is set, deeper levels and later siblings are no longer descended into.
+            // A snapshot with children counts only when the match lies below it.
             if (!foundIt)
             {
                 foreach (var t in input)
                 {
                     if (t.childSnapshotList != null)
                     {
-                        if (t.childSnapshotList != null)
+                        if (!foundIt)
                         {
-                            _runningSnapshotCount = (_runningSnapshotCount ?? 0) + 1;
                             snapList = t.childSnapshotList.ToList();
                             CountSnapshotsTillCurrent(snapList, currentSnapshot);
+                            if (foundIt) _runningSnapshotCount = (_runningSnapshotCount ?? 0) + 1;
                         }
                     }
                 }
@@ -144,14 +145,14 @@ namespace EvteTo.MP.RestBase.Client.Model
                 foreach (CustomFieldDef item in def)
                 {
                     VmCustomField valuePair = new VmCustomField { nameField = item.name, keyDef = item.key };
-                    // When the object has no customValue property, no definitions are added, so
-                    // the result is empty even if definitions exist.
+                    // When the object has no customValue property, every definition is listed
+                    // without a value.
                     if (values != null)
                     {
                         if (values.FirstOrDefault(x => x.key == item.key) is CustomFieldStringValue stringValue)
                             valuePair.valueField = stringValue.value;
-                        retVal.Add(valuePair);
                     }
+                    retVal.Add(valuePair);
                 }
 
                 return retVal.AsEnumerable();

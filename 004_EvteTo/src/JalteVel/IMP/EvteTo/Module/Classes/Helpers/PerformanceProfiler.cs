@@ -27,6 +27,14 @@ namespace JalteVel.IMP.EvteTo.Module.Classes.Helpers
 
                 ccdc.Add(averageCount);
 
+                // An average timer needs its base counter right after it.
+                ccdc.Add(new CounterCreationData()
+                {
+                    CounterName = "average time per operation base",
+                    CounterHelp = "Operations counted for the average duration",
+                    CounterType = PerformanceCounterType.AverageBase
+                });
+
                 // No category type is given, so the older overload is used, which decides single
                 // or multi instance on its own.
                 PerformanceCounterCategory.Create("JalteVel", "Jaltevel Performance Profiler Counters", ccdc);
@@ -35,9 +43,9 @@ namespace JalteVel.IMP.EvteTo.Module.Classes.Helpers
 
         public void WritePerformanceCounter(string Catogory, string Counter, string Instance, long Value)
         {
-            // Opened writable. Each call builds a new counter object and never disposes it.
-            PerformanceCounter _PSC = new PerformanceCounter(Catogory, Counter, Instance, false);
-            _PSC.RawValue = Value;
+            // Opened writable. Each call builds a new counter object and disposes it.
+            using (PerformanceCounter _PSC = new PerformanceCounter(Catogory, Counter, Instance, false))
+                _PSC.RawValue = Value;
         }
         
     }

@@ -106,11 +106,15 @@ namespace JalteVel.IMP.EvteTo.Module.Classes.PerformanceCounters
             {
                 PerformanceCounter perfCount = PerformanceCounterHelper.GetPerformanceCounter(categoryName, counterCreationData.CounterName, instanceName);
 
-                // Contains uses reference equality, and each call builds a new PerformanceCounter,
-                // so repeated calls for the same instance add duplicates.
-                if (!instanceCounters.Contains(perfCount))
+                // Each call builds a new PerformanceCounter, so a counter already tracked is found
+                // by its names, and the new object is disposed.
+                if (!instanceCounters.Any(x => x.CounterName == perfCount.CounterName && x.InstanceName == instanceName))
                 {
                     instanceCounters.Add(perfCount);
+                }
+                else
+                {
+                    perfCount.Dispose();
                 }
             }
         }
@@ -130,9 +134,10 @@ namespace JalteVel.IMP.EvteTo.Module.Classes.PerformanceCounters
                     .FirstOrDefault();
                 if (perfCount != null)
                 {
-                    // RemoveInstance clears the shared instance data, but the object stays in
+                    // RemoveInstance clears the shared instance data; the object leaves
                     // instanceCounters.
                     perfCount.RemoveInstance();
+                    instanceCounters.Remove(perfCount);
                 }
             }
         }
