@@ -172,15 +172,13 @@ Namespace Logging
                             Exit While
                         End If
 
-                        ' For known types the parser advances the stream itself. Each parser must
-                        ' read exactly the packet body, or the next header is read from the wrong
-                        ' offset; a parser that gives Nothing (a log entry of an unknown viewer)
-                        ' stops early, so the rest of its body is skipped by size. Unknown types
-                        ' are skipped by size bytes.
+                        ' For known types the parser reads the packet body; the next header is
+                        ' then found by size, also where a parser stops early (a log entry of an
+                        ' unknown viewer gives Nothing). Unknown types are skipped by size bytes.
                         Dim bodyStart = reader.BaseStream.Position
                         If ReadPacket(reader, type, size, Packet, logger) Then
                             Packets.Add(Packet)
-                            If Packet Is Nothing Then reader.BaseStream.Position = bodyStart + size
+                            reader.BaseStream.Position = bodyStart + size
                         Else
                             reader.BaseStream.Position += size
                         End If

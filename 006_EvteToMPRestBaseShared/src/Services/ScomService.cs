@@ -33,9 +33,10 @@ namespace EvteTo.MP.RestBase.Shared.Services
         /// <param name="managementServerName">Management server name</param>
         public ScomService(string managementServerName)
         {
-            // The server name is kept so later calls can rebuild the management group when it is
-            // null; the settings constructor leaves this field null and keeps its settings instead.
+            // The server name is kept, and settings for it, so later calls can rebuild the
+            // management group from the settings when it is null, as for the settings constructor.
             _managementServerName = managementServerName ?? throw new ArgumentNullException(nameof(managementServerName));
+            _managementGroupConnectionSettings = new ManagementGroupConnectionSettings(managementServerName);
             _managementGroup = new ManagementGroup(managementServerName);
         }
 
@@ -85,7 +86,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
         public Task<string> GetManagementGroupNameAsync()
         {
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -101,10 +102,10 @@ namespace EvteTo.MP.RestBase.Shared.Services
         /// </summary>
         public Task<IEnumerable<ManagementPackClass>> GetClassesAsync()
         {
-            // Each public call repeats this check: it rebuilds the group from the settings or the
-            // server name when it is missing and reconnects a dropped session before using it.
+            // Each public call repeats this check: it rebuilds the group from the settings when it
+            // is missing and reconnects a dropped session before using it.
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -127,7 +128,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
         public Task<IEnumerable<MonitoringAlertResolutionState>> GetResolutionStatesAsync()
         {
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -153,7 +154,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("rule id");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -175,7 +176,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("criteria");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -200,7 +201,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("alertId");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -220,7 +221,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
         public Task AddMonitoringConnectorAsync(ConnectorInfo connectorInfo, string connectorId)
         {
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -245,7 +246,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("connectorId");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -263,7 +264,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("subscription");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -284,7 +285,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("connector");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -305,7 +306,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException(nameof(connectorId));
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -329,7 +330,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException(nameof(connectorId));
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -349,7 +350,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("alert");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -372,7 +373,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("alerts");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -407,7 +408,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("Monitor id");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -430,7 +431,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("classId");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -451,7 +452,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("criteria");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -477,7 +478,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("monitoringObject");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -498,7 +499,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("className");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -522,7 +523,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("classId");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -545,7 +546,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("management pack class");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -569,7 +570,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("id");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -587,7 +588,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
         public Task<IEnumerable<Object>> SearchMonitorsAndRules(string searchValue)
         {
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -628,7 +629,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
         public IEnumerable<MonitoringObject> GetMonitoringObjectsByCriteria(string criteria, string classname)
         {
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -658,7 +659,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
         public IEnumerable<MonitoringObject> GetMonitoringObjectsByCriteria(MonitoringObjectCriteria criteria)
         {
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -686,7 +687,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("Classname");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
@@ -708,7 +709,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
                 throw new ArgumentNullException("Class name");
 
             if (_managementGroup == null)
-                _managementGroup = _managementGroupConnectionSettings != null ? new ManagementGroup(_managementGroupConnectionSettings) : new ManagementGroup(_managementServerName);
+                _managementGroup = new ManagementGroup(_managementGroupConnectionSettings);
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
