@@ -21,20 +21,20 @@ namespace EvteTo.MP.RestBase.Shared.Comparers
             if (ReferenceEquals(x, y))
                 return true;
 
-            var propertyCollections = x.Values.First();
-            var y_propertyCollections = y.Values.First();
+            var xProperties = x.Values.First();
+            var yProperties = y.Values.First();
             // Check for count
-            if (propertyCollections.Count != y_propertyCollections.Count)
+            if (xProperties.Count != yProperties.Count)
                 return false;
 
             // Item collections are equivalent, check values
-            foreach (var property in propertyCollections)
+            foreach (var property in xProperties)
             {
-                if (!y_propertyCollections.ContainsKey(property.Key))
+                if (!yProperties.ContainsKey(property.Key))
                 {
                     return false;
                 }
-                object propertyValue = y_propertyCollections[property.Key];
+                object propertyValue = yProperties[property.Key];
 
                 if (propertyValue == null && property.Value != null || propertyValue != null && property.Value == null)
                     return false;
