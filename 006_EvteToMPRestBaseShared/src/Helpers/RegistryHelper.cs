@@ -31,24 +31,24 @@ namespace EvteTo.MP.RestBase.Shared.Helpers
         }
         public static int? GetModuleDebugLevel(string moduleName)
         {
-            if (int.TryParse(GetValue(BASE_PATH_MODULES + moduleName, MODULE_DEBUGLEVEL)?.ToString(), out int key))
-                return key;
+            if (int.TryParse(GetValue(BASE_PATH_MODULES + moduleName, MODULE_DEBUGLEVEL)?.ToString(), out int moduleValue))
+                return moduleValue;
             if (int.TryParse(GetValue(BASE_PATH_MODULES, MODULE_DEBUGLEVEL)?.ToString(), out int generic))
                 return generic;
             return null;
         }
         public static int GetModuleTimeOut(string moduleName, bool isDiscovery)
         {
-            if (int.TryParse(GetValue(BASE_PATH_MODULES + moduleName, MODULE_TIMEOUT)?.ToString(), out int key))
-                return key;
+            if (int.TryParse(GetValue(BASE_PATH_MODULES + moduleName, MODULE_TIMEOUT)?.ToString(), out int moduleValue))
+                return moduleValue;
             if (int.TryParse(GetValue(BASE_PATH_MODULES, MODULE_TIMEOUT)?.ToString(), out int generic))
                 return generic;
             return isDiscovery ? DEFAULT_MODULE_TIMEOUT_DISCOVERY : DEFAULT_MODULE_TIMEOUT;
         }
         public static int GetModulePBPageSize(string moduleName, bool isDiscovery)
         {
-            if (int.TryParse(GetValue(BASE_PATH_MODULES + moduleName, MODULE_PBPAGESIZE)?.ToString(), out int key))
-                return key;
+            if (int.TryParse(GetValue(BASE_PATH_MODULES + moduleName, MODULE_PBPAGESIZE)?.ToString(), out int moduleValue))
+                return moduleValue;
             if (int.TryParse(GetValue(BASE_PATH_MODULES, MODULE_PBPAGESIZE)?.ToString(), out int generic))
                 return generic;
             return isDiscovery ? DEFAULT_MODULE_PBPAGESIZE_DISCOVERY : DEFAULT_MODULE_PBPAGESIZE;
