@@ -5,7 +5,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
 {
     public class Logger : ILogger
     {
-        private readonly TraceSource _logger;
+        private readonly TraceSource _traceSource;
         readonly int _pid;
         public String EventLogSource { get; private set; }
         public String EventLogName { get; private set; }
@@ -43,11 +43,11 @@ namespace EvteTo.MP.RestBase.Shared.Services
 
             EventLogSource = source;
             EventLogName = logName;
-            this._logger = new TraceSource(EventLogSource);
+            this._traceSource = new TraceSource(EventLogSource);
             // Removing the default listener leaves only the event log and console listeners.
-            _logger.Listeners.Remove("Default");
-            _logger.Listeners.Add(new EventLogTraceListener(source));
-            _logger.Listeners.Add(new ConsoleTraceListener());
+            _traceSource.Listeners.Remove("Default");
+            _traceSource.Listeners.Add(new EventLogTraceListener(source));
+            _traceSource.Listeners.Add(new ConsoleTraceListener());
 
             this.SetTraceLevel(debugLevel);
 
@@ -65,7 +65,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
             // The cap applies after the prefix is added, so the prefix is counted in the 30,000
             // characters. A message that is too long loses its tail and keeps the IDs.
             message = message.Substring(0, Math.Min(30000, message.Length));
-            this._logger.TraceEvent(type, code, message);
+            this._traceSource.TraceEvent(type, code, message);
         }
 
         public void TraceEvent(TraceEventType type, int code, String format, params Object[] args)
@@ -84,7 +84,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
             // final text past 30,000. A cut that splits a {n} placeholder can make the later
             // formatting throw.
             format = format.Substring(0, Math.Min(30000, format.Length));
-            this._logger.TraceEvent(type, code, format, args);
+            this._traceSource.TraceEvent(type, code, format, args);
         }
         
         /// <summary>
@@ -137,7 +137,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
 
             }
             // Switch.Level is a threshold, so Warning also passes Error and Critical events.
-            this._logger.Switch.Level = newLevel;
+            this._traceSource.Switch.Level = newLevel;
             // This records the raw input, so TraceLevel can hold a value such as 7 that maps to
             // Warning.
             TraceLevel = level;
