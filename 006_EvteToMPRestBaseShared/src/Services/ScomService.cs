@@ -605,10 +605,10 @@ namespace EvteTo.MP.RestBase.Shared.Services
             ManagementPackRuleCriteria managementPackRuleCriteria = new ManagementPackRuleCriteria("DisplayName LIKE '%" + escapedValue + "%' OR Name LIKE '%" + escapedValue + "%' OR Description LIKE '%" + escapedValue + "%'");
 
             IList<ManagementPackMonitor> monitors = _managementGroup.Monitoring.GetMonitors(managementPackMonitorCriteria);
-            IList<ManagementPackRule> rule = _managementGroup.Monitoring.GetRules(managementPackRuleCriteria);
+            IList<ManagementPackRule> rules = _managementGroup.Monitoring.GetRules(managementPackRuleCriteria);
 
             managementPackList.AddRange(monitors);
-            managementPackList.AddRange(rule);
+            managementPackList.AddRange(rules);
 
             // Monitors come first in the result, followed by rules, as two separate queries.
             return Task.FromResult(managementPackList.AsEnumerable());

@@ -42,9 +42,9 @@ namespace EvteTo.Tests.Shared
             Assert.Null(service.GetClassByName("Missing"));
             Assert.Equal("Closed", service.GetResolutionStatesAsync().Result.Single().Name);
 
-            var rule = service.GetRulesByCriteriaAsync("DisplayName LIKE '%CPU%' OR Description = 'disk space'").Result.ToList();
-            Assert.Equal(2, rule.Count);
-            Assert.Same(rule[0], service.GetRuleAsync(rule[0].Id.ToString()).Result);
+            var rules = service.GetRulesByCriteriaAsync("DisplayName LIKE '%CPU%' OR Description = 'disk space'").Result.ToList();
+            Assert.Equal(2, rules.Count);
+            Assert.Same(rules[0], service.GetRuleAsync(rules[0].Id.ToString()).Result);
             Assert.Equal("EvteTo.Host.State", service.GetMonitorsByClassId(_hostClass.Id.ToString()).Result.Single().Name);
             Assert.Equal(new[] { "EvteTo.Host.State", "EvteTo.Host.Cpu" }, service.SearchMonitorsAndRules("Host.S").Result.Concat(service.SearchMonitorsAndRules("cpu").Result)
                 .Select(o => o is ManagementPackRule r ? r.Name : ((ManagementPackMonitor)o).Name));
