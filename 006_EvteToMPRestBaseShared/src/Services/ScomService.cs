@@ -437,8 +437,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
 
             // The class id is escaped before it is quoted, and only monitors that set AlertOnState
             // are returned, so monitors that never raise alerts are left out.
-            IEnumerable<ManagementPackMonitor> monitors = await GetMonitorsByCriteria(new ManagementPackMonitorCriteria("TargetMonitoringClassId == '" + EscapeCriteriaValue(classId) + "' AND AlertOnState IS NOT NULL"));
-            return monitors;
+            return await GetMonitorsByCriteria(new ManagementPackMonitorCriteria("TargetMonitoringClassId == '" + EscapeCriteriaValue(classId) + "' AND AlertOnState IS NOT NULL"));
         }
 
         /// <summary>
@@ -507,9 +506,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
             // ArgumentNullException.
             ManagementPackClass managementPackClass = await GetClassByNameAsync(className);
 
-            IEnumerable<MonitoringObject> monitoringObjects = await GetMonitoringObjects(managementPackClass);
-
-            return monitoringObjects;
+            return await GetMonitoringObjects(managementPackClass);
         }
 
         /// <summary>
@@ -530,9 +527,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
             // Guid.Parse throws FormatException for a malformed id before any query is made.
             ManagementPackClass managementPackClass = _managementGroup.EntityTypes.GetClass(Guid.Parse(classId));
 
-            IEnumerable<MonitoringObject> monitoringObjects = await GetMonitoringObjects(managementPackClass);
-
-            return monitoringObjects;
+            return await GetMonitoringObjects(managementPackClass);
         }
         
         /// <summary>
@@ -637,8 +632,6 @@ namespace EvteTo.MP.RestBase.Shared.Services
             // constructor unchanged.
             ManagementPackClass targetClass = GetClassByName(classname);
 
-            IEnumerable<MonitoringObject> monitoringObjects = null;
-
             /*
              * String criteria use the class name, we will provide the class name target
              * SQL criteria = IsManaged = 0 AND LastModified &lt; XXXX (IsManaged and LastModified are attributes of the ObjectType)
@@ -646,9 +639,7 @@ namespace EvteTo.MP.RestBase.Shared.Services
             MonitoringObjectCriteria monObjCriteria = new MonitoringObjectCriteria(criteria, targetClass);
             // The caller's criteria string is used as given and is not escaped, so quoting inside
             // it is the caller's responsibility.
-            monitoringObjects = _managementGroup.EntityObjects.GetObjectReader<MonitoringObject>(monObjCriteria, ObjectQueryOptions.Default);
-
-            return monitoringObjects;
+            return _managementGroup.EntityObjects.GetObjectReader<MonitoringObject>(monObjCriteria, ObjectQueryOptions.Default);
         }
 
         /// <summary>
@@ -663,14 +654,10 @@ namespace EvteTo.MP.RestBase.Shared.Services
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
-            IEnumerable<MonitoringObject> monitoringObjects = null;
-
             /*
              * SQL criteria = IsManaged = 0 AND LastModified &lt; XXXX (IsManaged and LastModified are attributes of the ObjectType)
              */
-            monitoringObjects = _managementGroup.EntityObjects.GetObjectReader<MonitoringObject>(criteria, ObjectQueryOptions.Default);
-
-            return monitoringObjects;
+            return _managementGroup.EntityObjects.GetObjectReader<MonitoringObject>(criteria, ObjectQueryOptions.Default);
         }
         #endregion relationship
 
@@ -713,12 +700,9 @@ namespace EvteTo.MP.RestBase.Shared.Services
             if (!_managementGroup.IsConnected)
                 _managementGroup.Reconnect();
 
-            ManagementPackClass targetClass = null;
-
             // Same exact-name lookup as GetClassByNameAsync, kept synchronous for callers such as
             // GetMonitoringObjectsByCriteria.
-            targetClass = _managementGroup.EntityTypes.GetClasses(new ManagementPackClassCriteria("Name = '" + EscapeCriteriaValue(className) + "'")).FirstOrDefault();
-            return targetClass;
+            return _managementGroup.EntityTypes.GetClasses(new ManagementPackClassCriteria("Name = '" + EscapeCriteriaValue(className) + "'")).FirstOrDefault();
         }
 
         #endregion management pack object type
