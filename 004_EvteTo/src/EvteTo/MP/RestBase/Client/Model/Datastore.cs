@@ -132,10 +132,10 @@ namespace EvteTo.MP.RestBase.Client.Model
             var result = double.MinValue;
             if (DataSummary == null)
                 return result;
-            var capasity = Convert.ToDouble(DataSummary.capacity);
+            var capacity = Convert.ToDouble(DataSummary.capacity);
             // Bytes are divided by 1024 three times to give gigabytes, rounded to two places; for
             // example, 536870912000 bytes gives 500.00.
-            result = Math.Round((capasity / 1024 / 1024 / 1024), 2);
+            result = Math.Round((capacity / 1024 / 1024 / 1024), 2);
             return result;
         }
 
@@ -165,8 +165,8 @@ namespace EvteTo.MP.RestBase.Client.Model
             // Used space is capacity minus free space in bytes, converted to gigabytes only after
             // the subtraction, so the result is rounded once.
             var freeSpace = Convert.ToDouble(DataSummary.freeSpace);
-            var capasity = Convert.ToDouble(DataSummary.capacity);
-            var usedSpace = (capasity - freeSpace) / 1024 / 1024 / 1024;
+            var capacity = Convert.ToDouble(DataSummary.capacity);
+            var usedSpace = (capacity - freeSpace) / 1024 / 1024 / 1024;
             result = Math.Round(usedSpace, 2);
             return result;
         }
@@ -197,10 +197,10 @@ namespace EvteTo.MP.RestBase.Client.Model
             if (DataSummary == null)
                 return result;
             var freeSpace = Convert.ToDouble(DataSummary.freeSpace);
-            var capasity = Convert.ToDouble(DataSummary.capacity);
+            var capacity = Convert.ToDouble(DataSummary.capacity);
             // With a zero capacity this divides by zero and gives NaN or infinity, not an
             // exception. For example, 100 GB free of 400 GB gives 25.
-            var percentFree = freeSpace / capasity * 100;
+            var percentFree = freeSpace / capacity * 100;
 
             result = Math.Round(percentFree, 2);
             return result;
@@ -216,10 +216,10 @@ namespace EvteTo.MP.RestBase.Client.Model
             if (DataSummary == null)
                 return result;
             var freeSpace = Convert.ToDouble(DataSummary.freeSpace);
-            var capasity = Convert.ToDouble(DataSummary.capacity);
+            var capacity = Convert.ToDouble(DataSummary.capacity);
             // For example, 300 GB used of 400 GB gives 75; PercentFreeSpace plus PercentUsedSpace
             // is 100 up to rounding.
-            var percentUsed = (capasity - freeSpace) / capasity * 100;
+            var percentUsed = (capacity - freeSpace) / capacity * 100;
             result = Math.Round(percentUsed, 2);
             return result;
         }

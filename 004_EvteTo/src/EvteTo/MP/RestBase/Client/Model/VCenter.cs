@@ -23,32 +23,32 @@ namespace EvteTo.MP.RestBase.Client.Model
 
         public VCenter(ObjectContent[] objDataCenters)
         {
-            InitiVCenter(null, objDataCenters);
+            InitVCenter(null, objDataCenters);
         }
 
         public VCenter(string[] args)
         {
-            InitiVCenter(args, null);
+            InitVCenter(args, null);
         }
 
         public VCenter(string Url, string Username, string Password, AboutInfo VCenterAboutInfo)
         {
-            // The null slots fill the positions InitiVCenter skips, so Url, Username and Password
+            // The null slots fill the positions InitVCenter skips, so Url, Username and Password
             // land at indexes 1, 3 and 5.
-            this.InitiVCenter(new string[] { null, Url, null, Username, null, Password }, null);
+            this.InitVCenter(new string[] { null, Url, null, Username, null, Password }, null);
             this.VCenterInfo = VCenterAboutInfo;
         }
 
         public VCenter(string[] args, ObjectContent[] objDataCenters)
         {
-            InitiVCenter(args, objDataCenters);
+            InitVCenter(args, objDataCenters);
         }
 
         /// <summary>
         /// args is positional: only indexes 1, 3 and 5 are read, as Url, user name and Password, so
         /// it needs at least six entries or an IndexOutOfRangeException is thrown.
         /// </summary>
-        private void InitiVCenter(string[] args, ObjectContent[] objDataCenters)
+        private void InitVCenter(string[] args, ObjectContent[] objDataCenters)
         {
             if (args != null)
             {

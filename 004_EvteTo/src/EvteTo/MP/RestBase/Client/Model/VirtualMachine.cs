@@ -30,12 +30,12 @@ namespace EvteTo.MP.RestBase.Client.Model
             Runtime = obj.propSet.FirstOrDefault(x => x.name == "runtime")?.val as VirtualMachineRuntimeInfo;
             Host = obj.propSet.FirstOrDefault(x => x.name == "runtime.host")?.val as ManagedObjectReference;
             Summary = obj.propSet.FirstOrDefault(x => x.name == "summary")?.val as VirtualMachineSummary;
-            VirtualMachinePowerState _VMPowerState;
+            VirtualMachinePowerState powerState;
             // PowerState stays null when the property is missing or its text does not parse as a
             // power state name.
-            if (Enum.TryParse(obj.propSet.FirstOrDefault(x => x.name == "runtime.powerState")?.val?.ToString(), out _VMPowerState))
+            if (Enum.TryParse(obj.propSet.FirstOrDefault(x => x.name == "runtime.powerState")?.val?.ToString(), out powerState))
             {
-                PowerState = _VMPowerState;
+                PowerState = powerState;
             }
             Tags = obj.propSet.FirstOrDefault(x => x.name == "tag")?.val as Tag[];
         }

@@ -592,11 +592,11 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 			var psHardwareDiscovery = GetHardwareDiscoveryPropertyFilterSpec();
 			var psHardwareMonitoring = GetHardwareMonitoringPropertyFilterSpec();
 			var psResourceCommitment = GetResourceCommitmentPropertyFilterSpec();
-			var psGuestInfomation = GetGuestInformationPropertyFilterSpec();
+			var psGuestInformation = GetGuestInformationPropertyFilterSpec();
 
 			// Concat keeps duplicate PropertySpec entries per type (Datacenter appears in four
 			// lists, for example); they are merged per type below.
-			var uniquePropertySpecs = psDiscovery.Concat(psFullInventory).Concat(psMonitoring).Concat(psHardwareDiscovery).Concat(psHardwareMonitoring).Concat(psResourceCommitment).Concat(psGuestInfomation);
+			var uniquePropertySpecs = psDiscovery.Concat(psFullInventory).Concat(psMonitoring).Concat(psHardwareDiscovery).Concat(psHardwareMonitoring).Concat(psResourceCommitment).Concat(psGuestInformation);
 
 			// Distinct is deferred, so this sequence is re-evaluated on every enumeration,
 			// including by the caller through Item1 of the returned tuple.

@@ -6,10 +6,10 @@ namespace JalteVel.IMP.EvteTo.Module.Classes.Helpers
     {
         public PerformanceProfiler()
         {
-            CreatePerformanceCatogorys();
+            CreatePerformanceCategories();
         }
 
-        public void CreatePerformanceCatogorys()
+        public void CreatePerformanceCategories()
         {
             // The category is created only once; later runs keep the existing definition.
             if (!PerformanceCounterCategory.Exists("JalteVel"))
@@ -41,10 +41,10 @@ namespace JalteVel.IMP.EvteTo.Module.Classes.Helpers
             }
         }
 
-        public void WritePerformanceCounter(string Catogory, string Counter, string Instance, long Value)
+        public void WritePerformanceCounter(string Category, string Counter, string Instance, long Value)
         {
             // Opened writable. Each call builds a new counter object and disposes it.
-            using (PerformanceCounter _PSC = new PerformanceCounter(Catogory, Counter, Instance, false))
+            using (PerformanceCounter _PSC = new PerformanceCounter(Category, Counter, Instance, false))
                 _PSC.RawValue = Value;
         }
         
