@@ -596,18 +596,18 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 
 			// Concat keeps duplicate PropertySpec entries per type (Datacenter appears in four
 			// lists, for example); they are merged per type below.
-			var uniquePropertySpecs = psDiscovery.Concat(psFullInventory).Concat(psMonitoring).Concat(psHardwareDiscovery).Concat(psHardwareMonitoring).Concat(psResourceCommitment).Concat(psGuestInformation);
+			var propertySpecs = psDiscovery.Concat(psFullInventory).Concat(psMonitoring).Concat(psHardwareDiscovery).Concat(psHardwareMonitoring).Concat(psResourceCommitment).Concat(psGuestInformation);
 
 			// Distinct is deferred, so this sequence is re-evaluated on every enumeration,
 			// including by the caller through Item1 of the returned tuple.
-			var uniquePropertyTypes = uniquePropertySpecs.Select(x => x.type).Distinct();
+			var uniquePropertyTypes = propertySpecs.Select(x => x.type).Distinct();
 			var allPropertySpecs = new List<PropertySpec>();
 			foreach (var type in uniquePropertyTypes)
 			{
 				// Each type gets the union of its paths with duplicates removed. For example,
 				// Datacenter gets name, parent, datastore and hostFolder from discovery and full
 				// inventory, plus overallStatus from monitoring, giving five paths.
-				var reqPathSet = uniquePropertySpecs.Where(x => x.type == type).SelectMany(y => y.pathSet).Distinct().ToArray();
+				var reqPathSet = propertySpecs.Where(x => x.type == type).SelectMany(y => y.pathSet).Distinct().ToArray();
 				allPropertySpecs.Add(new PropertySpec() { type = type, pathSet = reqPathSet });
 			}
 
@@ -706,7 +706,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 		/// </summary>
 		public static PropertyFilterSpec[] GetCustomPropertyFilter(string propertyType, string[] propertyNames, ManagedObjectReference objSpec, TraversalSpec objTraversalSpec)
 		{
-			PropertyFilterSpec _rtn;
+			PropertyFilterSpec filterSpec;
 
 			// all = false makes the collector return only the paths in propertyNames.
 			var propertySpec = new PropertySpec()
@@ -732,7 +732,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 						   };
 			}
 
-			_rtn = new PropertyFilterSpec
+			filterSpec = new PropertyFilterSpec
 			{
 				propSet = new PropertySpec[]
 				   {
@@ -744,7 +744,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 				   }
 			};
 
-			var _rtnArray = new PropertyFilterSpec[] { _rtn };
+			var _rtnArray = new PropertyFilterSpec[] { filterSpec };
 			return _rtnArray;
 		}
 

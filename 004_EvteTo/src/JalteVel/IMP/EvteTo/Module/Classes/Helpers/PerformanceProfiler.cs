@@ -44,8 +44,8 @@ namespace JalteVel.IMP.EvteTo.Module.Classes.Helpers
         public void WritePerformanceCounter(string Category, string Counter, string Instance, long Value)
         {
             // Opened writable. Each call builds a new counter object and disposes it.
-            using (PerformanceCounter _PSC = new PerformanceCounter(Category, Counter, Instance, false))
-                _PSC.RawValue = Value;
+            using (PerformanceCounter performanceCounter = new PerformanceCounter(Category, Counter, Instance, false))
+                performanceCounter.RawValue = Value;
         }
         
     }

@@ -12,12 +12,12 @@ namespace JalteVel.IMP.EvteTo.Module.Classes.PerformanceCounters
         /// </summary>
         /// <param name="categoryName">Category name</param>
         /// <param name="categoryDescription">Category description</param>
-        /// <param name="counterCreationDataList">CounterCreationData object that will be included into the category</param>
+        /// <param name="counterCreationData">CounterCreationData object that will be included into the category</param>
         /// <returns></returns>
-        public static bool CreateIfNotExistCategory(string categoryName, string categoryDescription, CounterCreationData counterCreationDataList)
+        public static bool CreateIfNotExistCategory(string categoryName, string categoryDescription, CounterCreationData counterCreationData)
         {
             List<CounterCreationData> counters = new List<CounterCreationData>();
-            counters.Add(counterCreationDataList);
+            counters.Add(counterCreationData);
             return CreateIfNotExistCategory(categoryName, categoryDescription, counters);
         }
 
