@@ -48,8 +48,7 @@ namespace EvteTo.MP.RestBase.Client
             // guest data all read the same "<EventLogSource>.json" in the host folder. The
             // logger's event log source is what keeps these apart, so each caller must use a
             // logger with its own source.
-            var data = await Utilities.LoadFromFile<IEnumerable<GenericAlarmState>>($"{ _logger.EventLogSource }.json", Utilities.HostUrlToFolderName(_session.Host));
-            return data;
+            return await Utilities.LoadFromFile<IEnumerable<GenericAlarmState>>($"{ _logger.EventLogSource }.json", Utilities.HostUrlToFolderName(_session.Host));
         }
 
         /// <summary>
@@ -61,8 +60,7 @@ namespace EvteTo.MP.RestBase.Client
         {
             // Loads the same file name as GetAlarmStatesAsync, so triggered and all alarm states
             // differ only by the logger's source.
-            var alarms = await Utilities.LoadFromFile<IEnumerable<GenericAlarmState>>($"{ _logger.EventLogSource }.json", Utilities.HostUrlToFolderName(_session.Host));
-            return alarms;
+            return await Utilities.LoadFromFile<IEnumerable<GenericAlarmState>>($"{ _logger.EventLogSource }.json", Utilities.HostUrlToFolderName(_session.Host));
         }
 
         /// <summary>
@@ -119,8 +117,7 @@ namespace EvteTo.MP.RestBase.Client
         /// </summary>
         public async Task<IEnumerable<Event>> GetEventsAsync(DateTime start, DateTime end)
         {
-            var data = await Utilities.LoadFromFile<IEnumerable<Event>>($"{ _logger.EventLogSource }.json", Utilities.HostUrlToFolderName(_session.Host));
-            return data;
+            return await Utilities.LoadFromFile<IEnumerable<Event>>($"{ _logger.EventLogSource }.json", Utilities.HostUrlToFolderName(_session.Host));
         }
 
 
@@ -200,8 +197,7 @@ namespace EvteTo.MP.RestBase.Client
         {
             // The counter map comes only from the file. The session's MappedPerformanceCounters is
             // not read here.
-            var counters = await Utilities.LoadFromFile<Dictionary<string, PerfCounterInfo>>($"{ _logger.EventLogSource } PerformanceCounters.json", Utilities.HostUrlToFolderName(_session.Host));
-            return counters;
+            return await Utilities.LoadFromFile<Dictionary<string, PerfCounterInfo>>($"{ _logger.EventLogSource } PerformanceCounters.json", Utilities.HostUrlToFolderName(_session.Host));
         }
 
         /// <summary>
@@ -295,9 +291,7 @@ namespace EvteTo.MP.RestBase.Client
             // taken, so the same names in another order map to another file. The entity type also
             // becomes part of the name, so each type has its own recording.
             var fileName = $"{ _logger.EventLogSource } {entityType} {Utilities.GetChecksum(string.Join(";", counterNames))}.json";
-            var data = await Utilities.LoadFromFile<IEnumerable<PerfEntityMetricBase>>(fileName, Utilities.HostUrlToFolderName(_session.Host));
-
-            return data;
+            return await Utilities.LoadFromFile<IEnumerable<PerfEntityMetricBase>>(fileName, Utilities.HostUrlToFolderName(_session.Host));
         }
 
         /// <summary>
@@ -308,8 +302,7 @@ namespace EvteTo.MP.RestBase.Client
         {
             // A missing or unreadable file is not caught here, so any error reaches the caller of
             // the connection test.
-            var connectionTestResult = await Utilities.LoadFromFile<Dictionary<string, object>>($"{ _logger.EventLogSource }.json", Utilities.HostUrlToFolderName(_session.Host));
-            return connectionTestResult;
+            return await Utilities.LoadFromFile<Dictionary<string, object>>($"{ _logger.EventLogSource }.json", Utilities.HostUrlToFolderName(_session.Host));
         }
 
         /// <summary>

@@ -35,8 +35,7 @@ namespace EvteTo.MP.RestBase.Client
         {
             // The file name comes from the logger's event source, so alarms, triggered alarms and
             // events all read the same file.
-            var data = await Utilities.LoadFromFile<IEnumerable<GenericAlarmState>>(this._logger.EventLogSource + ".json", Utilities.HostUrlToFolderName(_session.Host));
-            return data;
+            return await Utilities.LoadFromFile<IEnumerable<GenericAlarmState>>(this._logger.EventLogSource + ".json", Utilities.HostUrlToFolderName(_session.Host));
         }
         public async Task<Dictionary<string, Dictionary<string, object>>> GetCommitmentAsync()
         {
@@ -98,8 +97,7 @@ namespace EvteTo.MP.RestBase.Client
         public async Task<IEnumerable<Event>> GetEventsAsync(DateTime start, DateTime end)
         {
             // The start and end arguments are not applied; all stored entries are returned.
-            var data = await Utilities.LoadFromFile<IEnumerable<Event>>(_logger.EventLogSource + ".json", Utilities.HostUrlToFolderName(_session.Host));
-            return data;
+            return await Utilities.LoadFromFile<IEnumerable<Event>>(_logger.EventLogSource + ".json", Utilities.HostUrlToFolderName(_session.Host));
         }
 
         public async Task<Dictionary<string, Dictionary<string, Dictionary<string, object>>>> GetGuestInformationAsync(string objectType, string virtualMachineId = null, string diskPath = null)
@@ -179,8 +177,7 @@ namespace EvteTo.MP.RestBase.Client
 
         public async Task<Dictionary<string, PerfCounterInfo>> GetMappedCounters()
         {
-            var counters = await Utilities.LoadFromFile<Dictionary<string, PerfCounterInfo>>("JalteVel EvteTo Collector Query PerformanceCounters.json", Utilities.HostUrlToFolderName(_session.Host));
-            return counters;
+            return await Utilities.LoadFromFile<Dictionary<string, PerfCounterInfo>>("JalteVel EvteTo Collector Query PerformanceCounters.json", Utilities.HostUrlToFolderName(_session.Host));
         }
 
         public async Task<Dictionary<string, Dictionary<string, object>>> GetObjectDiscoveryData(string datacenterObjectId, string dataObjects)
@@ -237,14 +234,12 @@ namespace EvteTo.MP.RestBase.Client
         {
             // The entityType, counterNames and format arguments are ignored; all stored metrics
             // are returned.
-            var data = await Utilities.LoadFromFile<IEnumerable<PerfEntityMetricBase>>("JalteVel EvteTo Collector Complete Performance.json", Utilities.HostUrlToFolderName(_session.Host));
-            return data;
+            return await Utilities.LoadFromFile<IEnumerable<PerfEntityMetricBase>>("JalteVel EvteTo Collector Complete Performance.json", Utilities.HostUrlToFolderName(_session.Host));
         }
 
         public async Task<IEnumerable<GenericAlarmState>> GetTriggeredAlarmStatesAsync(string[] properties)
         {
-            var alarms = await Utilities.LoadFromFile<IEnumerable<GenericAlarmState>>(this._logger.EventLogSource + ".json", Utilities.HostUrlToFolderName(_session.Host));
-            return alarms;
+            return await Utilities.LoadFromFile<IEnumerable<GenericAlarmState>>(this._logger.EventLogSource + ".json", Utilities.HostUrlToFolderName(_session.Host));
         }
 
         public Task<IEnumerable<ScriptOutputData<IEnumerable<WmiPerformanceData>>>> RunScriptOnGuestOsAsync(string guestUsername, string guestPassword, string[] virtualMachineIds)
@@ -255,8 +250,7 @@ namespace EvteTo.MP.RestBase.Client
         public async Task<Dictionary<string, object>> TestConnectionAsync()
         {
             // Returns the stored connection test result without contacting any server.
-            var connectionTestResult = await Utilities.LoadFromFile<Dictionary<string, object>>("JalteVel EvteTo Collector ConnectionTest.json", Utilities.HostUrlToFolderName(_session.Host));
-            return connectionTestResult;
+            return await Utilities.LoadFromFile<Dictionary<string, object>>("JalteVel EvteTo Collector ConnectionTest.json", Utilities.HostUrlToFolderName(_session.Host));
         }
     }
     

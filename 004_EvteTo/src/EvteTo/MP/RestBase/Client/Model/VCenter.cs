@@ -64,8 +64,7 @@ namespace EvteTo.MP.RestBase.Client.Model
                 _datacenters = new List<Datacenter>();
                 foreach (var item in objDataCenters)
                 {
-                    var temp = new Datacenter(item);
-                    _datacenters.Add(temp);
+                    _datacenters.Add(new Datacenter(item));
                 }
             }
         }

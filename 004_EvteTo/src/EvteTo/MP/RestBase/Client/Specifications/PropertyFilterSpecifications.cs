@@ -744,8 +744,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 				   }
 			};
 
-			var _rtnArray = new PropertyFilterSpec[] { filterSpec };
-			return _rtnArray;
+			return new PropertyFilterSpec[] { filterSpec };
 		}
 
 		public static TraversalSpec GetCustomTraversalSpec(string typeObj, string nameTraversalSpec, string propertyName, string nameSelectSet)
@@ -782,10 +781,8 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 		{
 			// This folder spec points back to itself by name, so nested datastore folders are
 			// walked to any depth through childEntity.
-			var traverSpec = GetCustomTraversalSpec("Folder",
+			return GetCustomTraversalSpec("Folder",
 				"datastoreFolderToDataStore", "childEntity", "datastoreFolderToDataStore");
-
-			return traverSpec;
 		}
 
 		/// <summary>
