@@ -89,7 +89,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 			};
 			spec.Add(crPropertyValue);
 
-			var incrPropertyValue = new PropertySpec
+			var computeResourcePropertyValue = new PropertySpec
 			{
 				type = "ComputeResource",
 				pathSet = new string[]
@@ -99,7 +99,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 					"host"
 				}
 			};
-			spec.Add(incrPropertyValue);
+			spec.Add(computeResourcePropertyValue);
 
 			var folderPropertyValue = new PropertySpec
 			{
@@ -226,7 +226,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 			};
 			spec.Add(crPropertyValue);
 
-			var incrPropertyValue = new PropertySpec
+			var computeResourcePropertyValue = new PropertySpec
 			{
 				type = "ComputeResource",
 				pathSet = new string[]
@@ -237,7 +237,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 					"resourcePool"
 				}
 			};
-			spec.Add(incrPropertyValue);
+			spec.Add(computeResourcePropertyValue);
 
 			var networkPropertyValue = new PropertySpec
 			{
@@ -380,7 +380,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 			};
 			spec.Add(crPropertyValue);
 
-			var incrPropertyValue = new PropertySpec
+			var computeResourcePropertyValue = new PropertySpec
 			{
 				type = "ComputeResource",
 				pathSet = new string[]
@@ -389,7 +389,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 					"parent"
 				}
 			};
-			spec.Add(incrPropertyValue);
+			spec.Add(computeResourcePropertyValue);
 
 			var networkPropertyValue = new PropertySpec
 			{
