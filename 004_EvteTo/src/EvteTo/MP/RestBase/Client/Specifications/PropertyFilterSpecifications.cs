@@ -89,7 +89,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 			};
 			spec.Add(crPropertyValue);
 
-			var incrPropertyValue = new PropertySpec
+			var computeResourcePropertyValue = new PropertySpec
 			{
 				type = "ComputeResource",
 				pathSet = new string[]
@@ -99,7 +99,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 					"host"
 				}
 			};
-			spec.Add(incrPropertyValue);
+			spec.Add(computeResourcePropertyValue);
 
 			var folderPropertyValue = new PropertySpec
 			{
@@ -226,7 +226,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 			};
 			spec.Add(crPropertyValue);
 
-			var incrPropertyValue = new PropertySpec
+			var computeResourcePropertyValue = new PropertySpec
 			{
 				type = "ComputeResource",
 				pathSet = new string[]
@@ -237,7 +237,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 					"resourcePool"
 				}
 			};
-			spec.Add(incrPropertyValue);
+			spec.Add(computeResourcePropertyValue);
 
 			var networkPropertyValue = new PropertySpec
 			{
@@ -380,7 +380,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 			};
 			spec.Add(crPropertyValue);
 
-			var incrPropertyValue = new PropertySpec
+			var computeResourcePropertyValue = new PropertySpec
 			{
 				type = "ComputeResource",
 				pathSet = new string[]
@@ -389,7 +389,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 					"parent"
 				}
 			};
-			spec.Add(incrPropertyValue);
+			spec.Add(computeResourcePropertyValue);
 
 			var networkPropertyValue = new PropertySpec
 			{
@@ -592,22 +592,22 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 			var psHardwareDiscovery = GetHardwareDiscoveryPropertyFilterSpec();
 			var psHardwareMonitoring = GetHardwareMonitoringPropertyFilterSpec();
 			var psResourceCommitment = GetResourceCommitmentPropertyFilterSpec();
-			var psGuestInfomation = GetGuestInformationPropertyFilterSpec();
+			var psGuestInformation = GetGuestInformationPropertyFilterSpec();
 
 			// Concat keeps duplicate PropertySpec entries per type (Datacenter appears in four
 			// lists, for example); they are merged per type below.
-			var uniquePropertySpecs = psDiscovery.Concat(psFullInventory).Concat(psMonitoring).Concat(psHardwareDiscovery).Concat(psHardwareMonitoring).Concat(psResourceCommitment).Concat(psGuestInfomation);
+			var propertySpecs = psDiscovery.Concat(psFullInventory).Concat(psMonitoring).Concat(psHardwareDiscovery).Concat(psHardwareMonitoring).Concat(psResourceCommitment).Concat(psGuestInformation);
 
 			// Distinct is deferred, so this sequence is re-evaluated on every enumeration,
 			// including by the caller through Item1 of the returned tuple.
-			var uniquePropertyTypes = uniquePropertySpecs.Select(x => x.type).Distinct();
+			var uniquePropertyTypes = propertySpecs.Select(x => x.type).Distinct();
 			var allPropertySpecs = new List<PropertySpec>();
 			foreach (var type in uniquePropertyTypes)
 			{
 				// Each type gets the union of its paths with duplicates removed. For example,
 				// Datacenter gets name, parent, datastore and hostFolder from discovery and full
 				// inventory, plus overallStatus from monitoring, giving five paths.
-				var reqPathSet = uniquePropertySpecs.Where(x => x.type == type).SelectMany(y => y.pathSet).Distinct().ToArray();
+				var reqPathSet = propertySpecs.Where(x => x.type == type).SelectMany(y => y.pathSet).Distinct().ToArray();
 				allPropertySpecs.Add(new PropertySpec() { type = type, pathSet = reqPathSet });
 			}
 
@@ -706,7 +706,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 		/// </summary>
 		public static PropertyFilterSpec[] GetCustomPropertyFilter(string propertyType, string[] propertyNames, ManagedObjectReference objSpec, TraversalSpec objTraversalSpec)
 		{
-			PropertyFilterSpec _rtn;
+			PropertyFilterSpec filterSpec;
 
 			// all = false makes the collector return only the paths in propertyNames.
 			var propertySpec = new PropertySpec()
@@ -732,7 +732,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 						   };
 			}
 
-			_rtn = new PropertyFilterSpec
+			filterSpec = new PropertyFilterSpec
 			{
 				propSet = new PropertySpec[]
 				   {
@@ -744,8 +744,7 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 				   }
 			};
 
-			var _rtnArray = new PropertyFilterSpec[] { _rtn };
-			return _rtnArray;
+			return new PropertyFilterSpec[] { filterSpec };
 		}
 
 		public static TraversalSpec GetCustomTraversalSpec(string typeObj, string nameTraversalSpec, string propertyName, string nameSelectSet)
@@ -782,10 +781,8 @@ namespace EvteTo.MP.RestBase.Client.Specifications
 		{
 			// This folder spec points back to itself by name, so nested datastore folders are
 			// walked to any depth through childEntity.
-			var traverSpec = GetCustomTraversalSpec("Folder",
+			return GetCustomTraversalSpec("Folder",
 				"datastoreFolderToDataStore", "childEntity", "datastoreFolderToDataStore");
-
-			return traverSpec;
 		}
 
 		/// <summary>
