@@ -4,7 +4,7 @@ Imports Xunit
 
 Namespace CoreLTests
 
-    ' L1: the licence check stays in force; only its refusals are reached.
+    ' The licence check stays in force; only its refusals are reached.
     Public Class LicenseManagerTests
 
         Private ReadOnly logger As New AdvancedLogger("CoreLTests")

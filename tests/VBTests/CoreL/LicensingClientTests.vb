@@ -6,7 +6,7 @@ Imports Xunit
 
 Namespace CoreLTests
 
-    ' L2: the LMS name does not resolve, and the default proxy is a closed port on 127.0.0.1.
+    ' The LMS name does not resolve, and the default proxy is a closed port on 127.0.0.1.
     Public Class LicensingClientTests
 
         <Fact>

@@ -3,7 +3,7 @@ Imports Xunit
 
 Namespace CoreLTests
 
-    ' L3: request and response documents out and back in.
+    ' Request and response documents out and back in.
     Public Class LicensingXmlTests
 
         Private Const Response As String = "<response lic_request=""TestNetwork"" success=""True"" result=""OK"" message=""""><LicenseStatus>VALID</LicenseStatus></response>"
