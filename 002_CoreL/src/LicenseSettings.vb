@@ -103,11 +103,11 @@ Public Class LicenseSettings
     Public Sub LogMe(ByVal logger As AdvancedLogger)
 
         'create a new logger message
-        Dim ed As New LoggerMessage("Please validate the following", logger)
-        ed.AddLine("Address: " & Me._terms.HardwareID)
-        ed.AddLine("Is Licensed: " & Me.IsLicensed)
-        ed.AddLine("Is Expired: " & Me.IsExpired)
-        ed.AddLine("Is Invalidated: " & Me.IsInvalidated)
+        Dim message As New LoggerMessage("Please validate the following", logger)
+        message.AddLine("Address: " & Me._terms.HardwareID)
+        message.AddLine("Is Licensed: " & Me.IsLicensed)
+        message.AddLine("Is Expired: " & Me.IsExpired)
+        message.AddLine("Is Invalidated: " & Me.IsInvalidated)
 
     End Sub
 

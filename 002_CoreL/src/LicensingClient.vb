@@ -128,14 +128,14 @@ Public Class LicensingClient
     ''' This overload sends RequestNewLicenseNoTicket and leaves the owner fields unset; the
     ''' approver password is masked in the debug log by LicensingRequest.ToString.
     ''' </summary>
-    Public Function RequestNewLicense(product As String, contractID As String, cucmIP As String, approverEmall As String, approverPassword As String, hid As String, logger As AdvancedLogger) As LicensingResponse
+    Public Function RequestNewLicense(product As String, contractID As String, cucmIP As String, approverEmail As String, approverPassword As String, hid As String, logger As AdvancedLogger) As LicensingResponse
         Dim request As New LicensingRequest
         request.RequestType = LicensingRequestType.RequestNewLicenseNoTicket
         request.Product = product
         request.ContractID = contractID
         request.HardwareID = hid
         request.CUCM_IP = cucmIP
-        request.ApproverEmail = approverEmall
+        request.ApproverEmail = approverEmail
         request.ApproverPassword = approverPassword
         ' Output to debug the request to the log file
         logger.Debug(request.ToString())
@@ -293,15 +293,15 @@ Public Class LicensingClient
         ' Internal Web Client - Direct or Default VIA Proxy
         ' 'Default Web Proxy' is also used for the nslookup requirement
         ' Call should only be allowed once (defaultWebPf returns/sets a cache variable)
-        Dim m As MandatoryWebClient = MandatoryWebClient.Create(Me.LMS_BaseURL, "", logger)
+        Dim webClient As MandatoryWebClient = MandatoryWebClient.Create(Me.LMS_BaseURL, "", logger)
 
         ' No HTTP request is sent on this path unless MandatoryWebClient has already confirmed the
         ' URL is reachable, directly or through a proxy.
-        If m.IsSuccessful Then
-            Me._isViaProxy = m.IsViaProxy
-            logger.Info($"MANDATORY URL '{Me.LMS_BaseURL}' reachable via {m.AccessDescription}")
+        If webClient.IsSuccessful Then
+            Me._isViaProxy = webClient.IsViaProxy
+            logger.Info($"MANDATORY URL '{Me.LMS_BaseURL}' reachable via {webClient.AccessDescription}")
             Try
-                Dim httpRequest As Net.HttpWebRequest = m.HttpRequest
+                Dim httpRequest As Net.HttpWebRequest = webClient.HttpRequest
                 logger.Debug("HTTP Web request created")
 
                 ' Set request method to POST else GET can fail when proxy requires authentication
@@ -350,9 +350,9 @@ Public Class LicensingClient
             End Try
             ' This runs after the Catch, so the client is closed whether or not the exchange
             ' succeeded.
-            m.Close(logger)
+            webClient.Close(logger)
         Else
-            logger.Warn($"MANDATORY URL '{Me.LMS_BaseURL}' unreacahble via '{m.AccessDescription}':'{m.ErrorDescription}'")
+            logger.Warn($"MANDATORY URL '{Me.LMS_BaseURL}' unreacahble via '{webClient.AccessDescription}':'{webClient.ErrorDescription}'")
             ' Callers treat Nothing as "not reachable", which is different from a response with
             ' Success = False.
             result = Nothing
@@ -660,10 +660,10 @@ Public Class LicensingResponse
                 r.ResultCode = root.XPath("result").String
                 r.ResultMessage = root.XPath("message").String
 
-                Dim RequestType As String = root.XPath("lic_request").String
+                Dim requestTypeName As String = root.XPath("lic_request").String
                 ' A lic_request value that isn't a LicensingRequestType name makes Enum.Parse
                 ' throw, which LMS_Query reports as ZZ999.
-                r.RequestType = DirectCast([Enum].Parse(GetType(LicensingRequestType), RequestType), LicensingRequestType)
+                r.RequestType = DirectCast([Enum].Parse(GetType(LicensingRequestType), requestTypeName), LicensingRequestType)
 
                 ' Add root level contract information
                 ' ----------------------------------------------------------------------------------

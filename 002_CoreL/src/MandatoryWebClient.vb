@@ -20,29 +20,29 @@ Namespace Global.CoreR.Networking
         Public HttpRequest As HttpWebRequest
 
         Public Shared Function Create(ByVal url As String, ByVal proxyURL As String, ByVal logger As AdvancedLogger) As MandatoryWebClient
-            Dim m As New MandatoryWebClient
+            Dim webClient As New MandatoryWebClient
             Dim target As New Uri(url)
 
-            m.AccessDescription = "direct"
-            If CanConnect(target.Host, target.Port, m.ErrorDescription) Then
-                m.IsSuccessful = True
-                m.HttpRequest = DirectCast(WebRequest.Create(target), HttpWebRequest)
-                m.HttpRequest.Proxy = Nothing
-                Return m
+            webClient.AccessDescription = "direct"
+            If CanConnect(target.Host, target.Port, webClient.ErrorDescription) Then
+                webClient.IsSuccessful = True
+                webClient.HttpRequest = DirectCast(WebRequest.Create(target), HttpWebRequest)
+                webClient.HttpRequest.Proxy = Nothing
+                Return webClient
             End If
 
             Dim proxy As IWebProxy = If(String.IsNullOrEmpty(proxyURL), WebRequest.DefaultWebProxy, New WebProxy(proxyURL))
-            If proxy Is Nothing OrElse proxy.IsBypassed(target) Then Return m
+            If proxy Is Nothing OrElse proxy.IsBypassed(target) Then Return webClient
             Dim proxyUri As Uri = proxy.GetProxy(target)
-            m.AccessDescription = "proxy " & proxyUri.ToString()
-            logger.Debug($"'{url}' not reachable directly ({m.ErrorDescription}); trying {m.AccessDescription}")
-            If CanConnect(proxyUri.Host, proxyUri.Port, m.ErrorDescription) Then
-                m.IsSuccessful = True
-                m.IsViaProxy = True
-                m.HttpRequest = DirectCast(WebRequest.Create(target), HttpWebRequest)
-                m.HttpRequest.Proxy = proxy
+            webClient.AccessDescription = "proxy " & proxyUri.ToString()
+            logger.Debug($"'{url}' not reachable directly ({webClient.ErrorDescription}); trying {webClient.AccessDescription}")
+            If CanConnect(proxyUri.Host, proxyUri.Port, webClient.ErrorDescription) Then
+                webClient.IsSuccessful = True
+                webClient.IsViaProxy = True
+                webClient.HttpRequest = DirectCast(WebRequest.Create(target), HttpWebRequest)
+                webClient.HttpRequest.Proxy = proxy
             End If
-            Return m
+            Return webClient
         End Function
 
         Private Shared Function CanConnect(ByVal host As String, ByVal port As Integer, ByRef errorDescription As String) As Boolean
