@@ -101,8 +101,7 @@ Public Class LicensingClient
         ' Output to debug the request to the log file
         logger.Debug(request.ToString())
 
-        Dim result As LicensingResponse = Me.LMS_Query(request, logger)
-        Return result
+        Return Me.LMS_Query(request, logger)
     End Function
 
 
@@ -119,8 +118,7 @@ Public Class LicensingClient
         ' Output to debug the request to the log file
         logger.Debug(request.ToString())
 
-        Dim result As LicensingResponse = Me.LMS_Query(request, logger)
-        Return result
+        Return Me.LMS_Query(request, logger)
     End Function
 
 
@@ -140,8 +138,7 @@ Public Class LicensingClient
         ' Output to debug the request to the log file
         logger.Debug(request.ToString())
 
-        Dim result As LicensingResponse = Me.LMS_Query(request, logger)
-        Return result
+        Return Me.LMS_Query(request, logger)
     End Function
 
 
@@ -194,8 +191,7 @@ Public Class LicensingClient
         request.ApproverEmail = approverEmail
         request.ApproverPassword = approverPassword
 
-        Dim result As LicensingResponse = Me.LMS_Query(request, logger)
-        Return result
+        Return Me.LMS_Query(request, logger)
     End Function
 
 
@@ -211,8 +207,7 @@ Public Class LicensingClient
             request.ApproverPassword = approverPassword
         End If
 
-        Dim result As LicensingResponse = Me.LMS_Query(request, logger)
-        Return result
+        Return Me.LMS_Query(request, logger)
     End Function
 
 
@@ -253,8 +248,7 @@ Public Class LicensingClient
         request.RequestType = LicensingRequestType.SubmitFeedback
         request.OwnerComment = comment
         request.Product = product
-        Dim result As LicensingResponse = Me.LMS_Query(request, logger)
-        Return result
+        Return Me.LMS_Query(request, logger)
     End Function
 
 
@@ -438,7 +432,7 @@ Public Class LicensingRequest
             "</request>"
         ' The array alternates token and value, so entries must be added and removed in pairs.
         ' Each token is wrapped in % on both sides, so no token is a substring of another.
-        Dim result As String = xml.ReplaceToken(
+        Return xml.ReplaceToken(
         {"%requestType%", Me.RequestType.ToString(),
          "%CONTRACTID%", Me.ContractID,
          "%rsaCapable%", Me.SysaviaRsaCapable.ToString(),
@@ -455,7 +449,6 @@ Public Class LicensingRequest
          "%APPROVEREMAIL%", Me.ApproverEmail,
          "%APPROVERPWD%", Me.ApproverPassword
         })
-        Return result
     End Function
 
 
@@ -615,7 +608,7 @@ Public Class LicensingResponse
 
         ' %CONTRACTID% and %CONTRACT_ID% are both filled from Contract_ID, so the two elements
         ' always carry the same value.
-        Dim result As String = xml.ReplaceToken(
+        Return xml.ReplaceToken(
         {"%SUCCESS%", Me.Success.ToString(),
          "%RESULTCODE%", Me.ResultCode,
          "%RESULTMESSAGE%", Me.ResultMessage,
@@ -638,8 +631,6 @@ Public Class LicensingResponse
          "%CONTRACT_EMAILDOMAIN%", Me.Contract_EmailDomain,
          "%CONTRACT_APPROVERS%", Me.Contract_Approvers
          })
-
-        Return result
     End Function
 
     Public Shared Function FromXml(xml As String) As LicensingResponse
