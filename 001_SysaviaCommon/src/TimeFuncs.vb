@@ -84,12 +84,12 @@ Public Class TimeFuncs
     End Function
 
     Public Shared Function IsDayInExcludedList(excludeList As String, myDate As Date) As Boolean
-        Dim del = TimeFuncs.DescribeDaysOfWeek(excludeList)
+        Dim excludedDays = TimeFuncs.DescribeDaysOfWeek(excludeList)
         Dim match As Boolean
         ' The first three letters of the English day name are searched in the expanded list, e.g.
         ' "Sat,Mon" gives "Monday-Saturday", which a Saturday matches. An empty or unrecognised
         ' list gives "", so no day is excluded.
-        match = Regex.Match(del, myDate.DayOfWeek.ToString().Substring(0, 3)).Success
+        match = Regex.Match(excludedDays, myDate.DayOfWeek.ToString().Substring(0, 3)).Success
 
         Return match
     End Function

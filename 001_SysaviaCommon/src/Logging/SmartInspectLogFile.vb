@@ -140,9 +140,9 @@ Namespace Logging
             Const maxFileSize As Integer = 83886080 '80 Mb
 
             Try
-                Dim path_readerSource As New FileInfo(filename_log)
-                If path_readerSource.Length > maxFileSize Then
-                    err = "File " & filename_log & " is too size (" & path_readerSource.Length & " bytes)"
+                Dim logFileInfo As New FileInfo(filename_log)
+                If logFileInfo.Length > maxFileSize Then
+                    err = "File " & filename_log & " is too size (" & logFileInfo.Length & " bytes)"
                     ' Returns Nothing with err set. A successful read returns a list, possibly
                     ' empty.
                     Return Nothing
@@ -155,7 +155,7 @@ Namespace Logging
                 Using readStream = New MemoryStream(fileBytes)
 
                     If Not IsValidLogFile(readStream) Then
-                        err = path_readerSource.Name & " invalid SmartInspect log file"
+                        err = logFileInfo.Name & " invalid SmartInspect log file"
                         Return Nothing
                     End If
                     Dim reader = New BinaryReader(readStream)

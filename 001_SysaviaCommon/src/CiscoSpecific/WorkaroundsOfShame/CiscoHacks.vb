@@ -8,10 +8,10 @@ Public Class CiscoHacks
             Dim StartToken As String = "<" & key & " uuid="
             ' If the tag is missing, the -1 index makes IndexOf throw, and the catch returns
             ' False.
-            Dim acount As Integer = xml.LastIndexOf(StartToken)
-            acount = xml.IndexOf(">", acount) + 1
-            Dim c2 As Integer = xml.IndexOf("</" & key & ">", acount)
-            Dim result As String = xml.Substring(acount, c2 - acount)
+            Dim valueStart As Integer = xml.LastIndexOf(StartToken)
+            valueStart = xml.IndexOf(">", valueStart) + 1
+            Dim valueEnd As Integer = xml.IndexOf("</" & key & ">", valueStart)
+            Dim result As String = xml.Substring(valueStart, valueEnd - valueStart)
             value = result
             ' Empty content returns False, but value has already been set to "".
             Return result.Length > 0
