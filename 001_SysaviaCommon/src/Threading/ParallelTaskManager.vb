@@ -149,10 +149,10 @@ Public Class ParallelTaskManager
         End Set
     End Property
 
-    Private Function getTaskByID(ByVal index As Integer) As ParallelTaskInfo
+    Private Function getTaskByID(ByVal id As Integer) As ParallelTaskInfo
         ' Nothing for an id that is not in the map.
         Dim pti As ParallelTaskInfo = Nothing
-        Me._parallelTaskMap.TryGetValue(index, pti)
+        Me._parallelTaskMap.TryGetValue(id, pti)
         Return pti
     End Function
 

@@ -5,17 +5,17 @@ Public Class SQLResultReader
     Private columns As Hashtable
     Private maxRowIndex As Integer
     ''' <summary>
-    ''' A is indexed (row, column); H maps each field name to its column index.
+    ''' table is indexed (row, column); columnIndexes maps each field name to its column index.
     ''' </summary>
-    Public Sub New(ByVal A As String(,), ByVal H As Hashtable)
-        dataTable = A
-        columns = H
+    Public Sub New(ByVal table As String(,), ByVal columnIndexes As Hashtable)
+        dataTable = table
+        columns = columnIndexes
         ' This is the upper bound of dimension 0, so 3 rows give 2 and Rows yields indexes 0 to 2.
-        maxRowIndex = A.GetUpperBound(0)
+        maxRowIndex = table.GetUpperBound(0)
     End Sub
 
-    Public Shared Function GetRows(ByVal A As String(,), ByVal H As Hashtable) As IEnumerable(Of SQLResultRow)
-        Return New SQLResultReader(A, H).Rows
+    Public Shared Function GetRows(ByVal table As String(,), ByVal columnIndexes As Hashtable) As IEnumerable(Of SQLResultRow)
+        Return New SQLResultReader(table, columnIndexes).Rows
     End Function
     Public ReadOnly Property Rows As IEnumerable(Of SQLResultRow)
         Get
