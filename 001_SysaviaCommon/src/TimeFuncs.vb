@@ -85,13 +85,10 @@ Public Class TimeFuncs
 
     Public Shared Function IsDayInExcludedList(excludeList As String, myDate As Date) As Boolean
         Dim excludedDays = TimeFuncs.DescribeDaysOfWeek(excludeList)
-        Dim match As Boolean
         ' The first three letters of the English day name are searched in the expanded list, e.g.
         ' "Sat,Mon" gives "Monday-Saturday", which a Saturday matches. An empty or unrecognised
         ' list gives "", so no day is excluded.
-        match = Regex.Match(excludedDays, myDate.DayOfWeek.ToString().Substring(0, 3)).Success
-
-        Return match
+        Return Regex.Match(excludedDays, myDate.DayOfWeek.ToString().Substring(0, 3)).Success
     End Function
 
     Public Shared Function IsScheduledDay(curDate As Date, baseDate As Date, interval As Integer) As Boolean
@@ -165,8 +162,7 @@ Public Class TimeFuncs
 
         ' The "s" is added only when the count is above 1, so 0 and 1 stay singular.
         Dim f As Func(Of Tuple(Of TimeFuncs.TimeSpanElement, Integer), String) = Function(x) String.Concat(CStr(x.Item2), " ", x.Item1.ToString(), If(x.Item2 > 1, "s", String.Empty))
-        Dim str As String = String.Join(", ", parts.Select(f))
-        Return str
+        Return String.Join(", ", parts.Select(f))
     End Function
 
 End Class

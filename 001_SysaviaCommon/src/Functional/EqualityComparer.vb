@@ -19,13 +19,10 @@ Public Class EqualityComparer(Of T, TKey)
     ''' Nothing.
     ''' </summary>
     Public Overloads Function Equals(x As T, y As T) As Boolean Implements IEqualityComparer(Of T).Equals
-        Dim result As Boolean =
-            Me.keySelectors _
+        Return Me.keySelectors _
             .All(Function(ks)
                      Return ks(x).Equals(ks(y))
                  End Function)
-
-        Return result
     End Function
 
     Public Overloads Function GetHashCode(obj As T) As Integer Implements IEqualityComparer(Of T).GetHashCode
