@@ -17,7 +17,7 @@ Public Class TimeFuncs
         If Not t Is Nothing Then
             LocalTime = DateAdd(DateInterval.Second, TimeZone.CurrentTimeZone.GetUtcOffset(Now).TotalSeconds, CDate(t)).ToLocalTime
         Else
-            LocalTime = DateAdd(DateInterval.Second, TimeZone.CurrentTimeZone.GetUtcOffset(Now).TotalSeconds, CDate(Now)).ToLocalTime
+            LocalTime = DateAdd(DateInterval.Second, TimeZone.CurrentTimeZone.GetUtcOffset(Now).TotalSeconds, Now).ToLocalTime
         End If
     End Function
 
