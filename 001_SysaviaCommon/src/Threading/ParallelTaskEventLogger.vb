@@ -30,7 +30,7 @@ Public Class ParallelTaskLogEventArgs
     Public Property Data As Object
 End Class
 
-Public Class ParallelTaskPrgressEventArgs
+Public Class ParallelTaskProgressEventArgs
     Inherits EventArgs
 
     ' Properties

@@ -44,7 +44,7 @@ Public Class ParallelTaskLogViewer
     Public Sub OnTaskFaulted(taskID As Integer, exception As Exception) Implements IParallelTaskViewer.OnTaskFaulted
     End Sub
 
-    Public Sub OnTaskProgress(taskID As Integer, progress As ParallelTaskPrgressEventArgs) Implements IParallelTaskViewer.OnTaskProgress
+    Public Sub OnTaskProgress(taskID As Integer, progress As ParallelTaskProgressEventArgs) Implements IParallelTaskViewer.OnTaskProgress
     End Sub
 
     Public Sub OnTasksCleared() Implements IParallelTaskViewer.OnTasksCleared

@@ -58,7 +58,7 @@ Public Class ParallelTaskManager
         Me.OnTaskAdded(id)
         ' Handlers are attached before the task can be started, so no progress or log event is
         ' missed. The lambdas capture id, so events keep that id even after ClearTasks.
-        AddHandler evtLoggerInstance.ProgressReported, Sub(current, max) Me.OnTaskProgressReported(id, New ParallelTaskPrgressEventArgs() With {.Current = current, .Maximum = max})
+        AddHandler evtLoggerInstance.ProgressReported, Sub(current, max) Me.OnTaskProgressReported(id, New ParallelTaskProgressEventArgs() With {.Current = current, .Maximum = max})
         AddHandler evtLoggerInstance.EventLogged, Sub(logType, msg, data) Me.OnTaskEventLogged(id, New ParallelTaskLogEventArgs() With {.LogEventType = logType, .Message = msg, .Data = data})
         newTask.ContinueWith(Sub(t) If t.IsFaulted Then Me.OnTaskFaulted(id, t.Exception.InnerException) Else If Not t.IsCanceled Then Me.OnTaskCompleted(id))
 
@@ -236,7 +236,7 @@ Public Class ParallelTaskManager
         Next
     End Sub
 
-    Private Sub OnTaskProgressReported(ByVal taskID As Integer, ByVal progress As ParallelTaskPrgressEventArgs)
+    Private Sub OnTaskProgressReported(ByVal taskID As Integer, ByVal progress As ParallelTaskProgressEventArgs)
         For Each x In Me._viewers
             x.OnTaskProgress(taskID, progress)
         Next

@@ -51,7 +51,7 @@ Public Interface IParallelTaskViewer
     Sub OnTaskCompleted(taskID As Integer)
     Sub OnTaskFaulted(taskID As Integer, exception As Exception)
     Sub OnTaskEventLogged(taskID As Integer, logEvent As ParallelTaskLogEventArgs)
-    Sub OnTaskProgress(taskID As Integer, progress As ParallelTaskPrgressEventArgs)
+    Sub OnTaskProgress(taskID As Integer, progress As ParallelTaskProgressEventArgs)
     Sub OnTasksCleared()
 End Interface
 

@@ -61,7 +61,7 @@ Namespace CommonTests
             End Sub
             Public Sub OnTaskEventLogged(taskID As Integer, logEvent As ParallelTaskLogEventArgs) Implements IParallelTaskViewer.OnTaskEventLogged
             End Sub
-            Public Sub OnTaskProgress(taskID As Integer, progress As ParallelTaskPrgressEventArgs) Implements IParallelTaskViewer.OnTaskProgress
+            Public Sub OnTaskProgress(taskID As Integer, progress As ParallelTaskProgressEventArgs) Implements IParallelTaskViewer.OnTaskProgress
             End Sub
             Public Sub OnTasksCleared() Implements IParallelTaskViewer.OnTasksCleared
             End Sub
