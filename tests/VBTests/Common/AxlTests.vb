@@ -4,7 +4,7 @@ Imports Xunit
 
 Namespace CommonTests
 
-    ' C10: AXL SQL results, UUIDs, XML values and type copies.
+    ' AXL SQL results, UUIDs, XML values and type copies.
     Public Class AxlTests
 
         Public Class RPhone

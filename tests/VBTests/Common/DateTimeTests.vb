@@ -5,7 +5,7 @@ Imports Xunit
 
 Namespace CommonTests
 
-    ' C5: dates and times.
+    ' Dates and times.
     Public Class DateTimeTests
 
         Private ReadOnly logger As New AdvancedLogger("CommonTests")

@@ -7,7 +7,7 @@ Imports Xunit
 
 Namespace CommonTests
 
-    ' C6: e-mail addresses, and a mail sent through an SMTP server on 127.0.0.1 (Debian's python3 smtpd).
+    ' E-mail addresses, and a mail sent through an SMTP server on 127.0.0.1 (Debian's python3 smtpd).
     Public Class EmailTests
 
         Private ReadOnly logger As New AdvancedLogger("CommonTests")

@@ -3,7 +3,7 @@ Imports Xunit
 
 Namespace CommonTests
 
-    ' C4: coalesce, matching and LINQ helpers.
+    ' Coalesce, matching and LINQ helpers.
     Public Class FunctionalTests
 
         <Fact>

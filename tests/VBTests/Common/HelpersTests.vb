@@ -9,7 +9,7 @@ Imports Xunit
 
 Namespace CommonTests
 
-    ' C7 HTML, IO, object and XML helpers; C8 CLIProcess; C9 ADOHelper without a server; C11 PropertyChangeTracker.
+    ' HTML, IO, object and XML helpers; CLIProcess; ADOHelper without a server; PropertyChangeTracker.
     Public Class HelpersTests
 
         Private ReadOnly logger As New AdvancedLogger("CommonTests")

@@ -4,7 +4,7 @@ Imports Xunit
 
 Namespace CommonTests
 
-    ' C14: Impersonate and NetDrive call Windows DLLs, absent here; what runs without them.
+    ' Impersonate and NetDrive call Windows DLLs, absent here; what runs without them.
     Public Class NetDriveTests
 
         Private ReadOnly logger As New AdvancedLogger("CommonTests")

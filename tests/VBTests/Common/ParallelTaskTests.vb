@@ -5,7 +5,7 @@ Imports Xunit
 
 Namespace CommonTests
 
-    ' C12: ParallelTaskManager with ParallelTaskLogViewer.
+    ' ParallelTaskManager with ParallelTaskLogViewer.
     Public Class ParallelTaskTests
 
         Private ReadOnly logger As New AdvancedLogger("CommonTests")

@@ -6,7 +6,7 @@ Imports Xunit
 
 Namespace CommonTests
 
-    ' C13: WinForms controls (run under Xvfb).
+    ' WinForms controls (run under Xvfb).
     Public Class WinFormsTests
 
         Private ReadOnly logger As New AdvancedLogger("CommonTests")
