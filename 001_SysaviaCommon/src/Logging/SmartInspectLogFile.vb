@@ -66,12 +66,12 @@ Namespace Logging
                     ' "<temp>\SmartInspect\app.sil.html#app.sil_error_2".
                     Dim fileSave_Path = Temp_dir & "\" & System.IO.Path.GetFileName(path) & ".html"
 
-                    Dim error_css = System.IO.Path.GetFileName(path) & "_error_" & i
+                    Dim error_anchor = System.IO.Path.GetFileName(path) & "_error_" & i
                     HTML_Packets.AppendLine(
                         HTML_Text_error(errorText) & "<BR />")
 
                     errors_title_Coll.Add(errorText)
-                    errors_link_Coll.Add("<a href='" & fileSave_Path & "#" & error_css & "'>" & errorText & "</a>")
+                    errors_link_Coll.Add("<a href='" & fileSave_Path & "#" & error_anchor & "'>" & errorText & "</a>")
 
                 Next
 
