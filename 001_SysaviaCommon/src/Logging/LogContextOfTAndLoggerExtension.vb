@@ -109,11 +109,11 @@ Namespace Logging
             If Not _resultDescriber Is Nothing AndAlso Not _result Is Nothing Then resultText = _resultDescriber(_result)
         End Sub
 
-        Public Sub LogResult(ByVal results As IEnumerable(Of SQLResultRow), p2 As Object, p3 As String)
-            ' p2 may bring a row dumper; by default a row shows as "field=value, ...". p3 names a row.
-            Dim rowDumper = If(TryCast(p2, Func(Of SQLResultRow, String)),
+        Public Sub LogResult(ByVal results As IEnumerable(Of SQLResultRow), dumper As Object, itemName As String)
+            ' dumper may be a row dumper; by default a row shows as "field=value, ...". itemName names a row.
+            Dim rowDumper = If(TryCast(dumper, Func(Of SQLResultRow, String)),
                                Function(row As SQLResultRow) String.Join(", ", row.KeyValues.Select(Function(kv) kv.Key & "=" & kv.Value)))
-            LogResult(results, rowDumper, If(p3, "row"))
+            LogResult(results, rowDumper, If(itemName, "row"))
         End Sub
     End Class
 
