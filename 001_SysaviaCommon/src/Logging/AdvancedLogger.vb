@@ -44,7 +44,7 @@ Public Class AdvancedLogger
     ''' <remarks></remarks>
     Public Shared main As Session = Nothing
     ''' <summary>
-    ''' the main smartinstpect instance
+    ''' the main SmartInspect instance
     ''' </summary>
     ''' <remarks></remarks>
     Public Shared mainApplication As SmartInspect = Nothing
