@@ -25,8 +25,8 @@ Public Class PropertyChangeTracker
         _logger = logger
         ' The delegate is kept so that RemoveHandler receives the same instance; a new lambda
         ' would not match and would stay attached.
-        _dataChangedEventHander = Sub(obj, arg) OnPropertyChanged(arg)
-        AddHandler _target.PropertyChanged, _dataChangedEventHander
+        _dataChangedEventHandler = Sub(obj, arg) OnPropertyChanged(arg)
+        AddHandler _target.PropertyChanged, _dataChangedEventHandler
 
     End Sub
     Public Shared Function TrackChanges(target As INotifyPropertyChanged, logger As Common.Logging.AdvancedLogger) As PropertyChangeTracker
@@ -49,7 +49,7 @@ Public Class PropertyChangeTracker
 #Region "Properties"
     Private _changes As List(Of ChangedField)
     Private _target As INotifyPropertyChanged
-    Private _dataChangedEventHander As PropertyChangedEventHandler
+    Private _dataChangedEventHandler As PropertyChangedEventHandler
     Private _logger As Logging.AdvancedLogger
     Public ReadOnly Property Changes As IEnumerable(Of ChangedField)
         Get
@@ -60,7 +60,7 @@ Public Class PropertyChangeTracker
 #End Region
 #Region "IDisposable"
     Public Sub Dispose() Implements IDisposable.Dispose
-        If _target IsNot Nothing AndAlso _dataChangedEventHander IsNot Nothing Then RemoveHandler _target.PropertyChanged, _dataChangedEventHander
+        If _target IsNot Nothing AndAlso _dataChangedEventHandler IsNot Nothing Then RemoveHandler _target.PropertyChanged, _dataChangedEventHandler
     End Sub
 #End Region
 End Class
