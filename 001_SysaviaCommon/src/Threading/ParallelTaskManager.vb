@@ -58,7 +58,7 @@ Public Class ParallelTaskManager
         Me.OnTaskAdded(id)
         ' Handlers are attached before the task can be started, so no progress or log event is
         ' missed. The lambdas capture id, so events keep that id even after ClearTasks.
-        AddHandler evtLoggerInstance.ProgressReported, Sub(current, max) Me.OnTaskProgressReported(id, New ParallelTaskPrgressEventArgs() With {.Current = current, .Maximum = max})
+        AddHandler evtLoggerInstance.ProgressReported, Sub(current, max) Me.OnTaskProgressReported(id, New ParallelTaskProgressEventArgs() With {.Current = current, .Maximum = max})
         AddHandler evtLoggerInstance.EventLogged, Sub(logType, msg, data) Me.OnTaskEventLogged(id, New ParallelTaskLogEventArgs() With {.LogEventType = logType, .Message = msg, .Data = data})
         newTask.ContinueWith(Sub(t) If t.IsFaulted Then Me.OnTaskFaulted(id, t.Exception.InnerException) Else If Not t.IsCanceled Then Me.OnTaskCompleted(id))
 
@@ -149,10 +149,10 @@ Public Class ParallelTaskManager
         End Set
     End Property
 
-    Private Function getTaskByID(ByVal index As Integer) As ParallelTaskInfo
+    Private Function getTaskByID(ByVal id As Integer) As ParallelTaskInfo
         ' Nothing for an id that is not in the map.
         Dim pti As ParallelTaskInfo = Nothing
-        Me._parallelTaskMap.TryGetValue(index, pti)
+        Me._parallelTaskMap.TryGetValue(id, pti)
         Return pti
     End Function
 
@@ -236,7 +236,7 @@ Public Class ParallelTaskManager
         Next
     End Sub
 
-    Private Sub OnTaskProgressReported(ByVal taskID As Integer, ByVal progress As ParallelTaskPrgressEventArgs)
+    Private Sub OnTaskProgressReported(ByVal taskID As Integer, ByVal progress As ParallelTaskProgressEventArgs)
         For Each x In Me._viewers
             x.OnTaskProgress(taskID, progress)
         Next
