@@ -13,7 +13,7 @@ Public Class LogContext
     Private newCallStackFrame As Boolean
     Private threaded As Boolean
     Private threadName As String
-    Private _savedMethodCallText As String
+    Private savedMethodCallText As String
     Private hasFaulted As Boolean
     Private hasCanceled As Boolean
     Protected logger As AdvancedLogger
@@ -37,10 +37,10 @@ Public Class LogContext
         newCallStackFrame = options.HasFlag(LogContextOptions.NewCallStackFrame)
         threaded = options.HasFlag(LogContextOptions.Threaded)
         Me.threadName = threadName
-        _savedMethodCallText = logger.GetMethodCallText(methodStr, objectStr, stateStr, arguments)
+        savedMethodCallText = logger.GetMethodCallText(methodStr, objectStr, stateStr, arguments)
         If isSilent Then Return
         If threaded Then logger.EnterThread(threadName)
-        If newCallStackFrame Then logger.EnterMethod(_savedMethodCallText)
+        If newCallStackFrame Then logger.EnterMethod(savedMethodCallText)
     End Sub
     Public Sub SetFaulted()
         hasFaulted = True
@@ -53,9 +53,9 @@ Public Class LogContext
             Return logger
         End Get
     End Property
-    Public ReadOnly Property SavedMethodCallText As String
+    Public ReadOnly Property SavedMethodCallTextProperty As String
         Get
-            Return _savedMethodCallText
+            Return savedMethodCallText
         End Get
     End Property
     ''' <summary>
@@ -69,7 +69,7 @@ Public Class LogContext
         If Not disposing Then Return
         If mayBeUpdated Then UpdateResult()
         If isSilent Then Return
-        If Not String.IsNullOrEmpty(resultData) Then logger.LogData(resultData, "Result of " & _savedMethodCallText)
+        If Not String.IsNullOrEmpty(resultData) Then logger.LogData(resultData, "Result of " & savedMethodCallText)
         Dim outcome = If(hasFaulted, "failed", If(hasCanceled, "canceled", ""))
         If Not String.IsNullOrEmpty(resultText) Then outcome = If(outcome = "", "", outcome & ", ") & "returned " & resultText
         If newCallStackFrame Then logger.leaveMethodInternal(outcome)
@@ -113,7 +113,7 @@ Public Class LogContext
         If Not isSilent Then logger.LogOutput(data, description, dumper)
     End Sub
     Public Sub LogException(ex As Exception)
-        logger.LogException(ex, _savedMethodCallText)
+        logger.LogException(ex, savedMethodCallText)
     End Sub
     Public Sub Watch(Of T)(name As String, value As T)
         If Not isSilent Then logger.Watch(name, value)

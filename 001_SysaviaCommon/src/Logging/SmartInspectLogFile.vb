@@ -237,14 +237,14 @@ Namespace Logging
         End Function
 
         ''' <summary>
-        ''' The PacketType codes select the control command, log entry, process flow and
+        ''' Type codes 50, 100, 200 and 300 select the control command, log entry, process flow and
         ''' watch parsers, and must match IsValidPacket. Returns False only for an unknown type. It
         ''' returns True even when a parser gives Nothing, so packet may be Nothing.
         ''' </summary>
         Private Shared Function ReadPacket(ByVal reader As BinaryReader, ByVal type As Short, ByVal size As Integer, ByRef packet As Gurock.SmartInspect.Packet, logger As AdvancedLogger) As Boolean
             Select Case type
 
-                Case PacketType.ControlCommand
+                Case 50
                     If logger IsNot Nothing Then
                         Dim parse_time =
                             logger.LogCodeSection("SmartInspectLogFile.ReadControlCommand")
@@ -253,7 +253,7 @@ Namespace Logging
                     Else
                         packet = ReadControlCommand(reader)
                     End If
-                Case PacketType.LogEntry
+                Case 100
                     If logger IsNot Nothing Then
                         Dim parse_time =
                             logger.LogCodeSection("SmartInspectLogFile.ReadLogEntry")
@@ -266,9 +266,9 @@ Namespace Logging
                         Dim parse_time_end =
                             logger.LogCodeSection("SmartInspectLogFile.ReadLogEntry:end")
                     End If
-                Case PacketType.ProcessFlow
+                Case 200
                     packet = ReadProcessFlow(reader)
-                Case PacketType.Watch
+                Case 300
                     packet = ReadWatch(reader)
                 Case Else
 
@@ -279,7 +279,7 @@ Namespace Logging
 
         Private Shared Function IsValidPacket(ByVal type As Short) As Boolean
             ' Keep in step with the cases in ReadPacket.
-            Return (type = PacketType.ControlCommand OrElse type = PacketType.LogEntry OrElse type = PacketType.ProcessFlow OrElse type = PacketType.Watch)
+            Return (type = 50 OrElse type = 100 OrElse type = 200 OrElse type = 300)
         End Function
 
         Private Shared Function ReadControlCommand(ByVal reader As BinaryReader) As Gurock.SmartInspect.Packet
