@@ -17,7 +17,6 @@ namespace EvteTo.MP.RestBase.Shared.Services
     /// </summary>
     public class ScomService : IScomService
     {
-        private readonly string _managementServerName;
         private readonly ManagementGroupConnectionSettings _managementGroupConnectionSettings;
 
         /// <summary>
@@ -33,10 +32,9 @@ namespace EvteTo.MP.RestBase.Shared.Services
         /// <param name="managementServerName">Management server name</param>
         public ScomService(string managementServerName)
         {
-            // The server name is kept, and settings for it, so later calls can rebuild the
-            // management group from the settings when it is null, as for the settings constructor.
-            _managementServerName = managementServerName ?? throw new ArgumentNullException(nameof(managementServerName));
-            _managementGroupConnectionSettings = new ManagementGroupConnectionSettings(managementServerName);
+            // Settings for the server are kept, so later calls can rebuild the management group
+            // from them when it is null, as for the settings constructor.
+            _managementGroupConnectionSettings = new ManagementGroupConnectionSettings(managementServerName ?? throw new ArgumentNullException(nameof(managementServerName)));
             _managementGroup = new ManagementGroup(managementServerName);
         }
 
